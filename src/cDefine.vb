@@ -664,6 +664,10 @@ Public Class cDefine
         MODE_LAYOUT_MAP_LOCAL = 13
         MODE_PICTURE_MAP_LOCAL = 14
         MODE_LAYOUT_PICTURE_MAP_LOCAL = 15
+        ''' <summary>
+        ''' ConfirmPicMake のローカル情報判定用：この値以上はローカル情報のビットを持つ
+        ''' </summary>
+        MODE_MAP_LAYOUT_PICTURE_LOCAL = 8
 
     End Enum
 
@@ -678,6 +682,9 @@ Public Class cDefine
         Pict_Madori = 1
         Pict_Photo = 2
         Pict_Movie = 5
+        Pict_Exterior = 2
+        Pict_Pano = 5
+        Pict_Douga = 5
 
     End Enum
 
@@ -827,5 +834,36 @@ Public Class cDefine
         Public strPreview As String
 
     End Class
+
+    Public Enum HP_KAIIN_KIND_IS
+        HP_KAIIN_KIND_IS_NONOPEN = 0
+    End Enum
+
+    Public Enum PICTURE_KIND_IS
+        KIND_IS_MADORI = 1
+        KIND_IS_PICT = 2
+        KIND_IS_MOVIE = 5
+    End Enum
+
+    Public Enum DATA_KIND_IS
+        KIND_IS_FOOTER = 1
+    End Enum
+
+    Public Enum ENM_SYUBETU_MAX
+        SYUBETU_KODATE = 0
+        SYUBETU_MANSYON = 1
+        SYUBETU_TOCHI = 2
+        SYUBETU_ZAIGOU = 3
+        SYUBETU_MAX = 4
+    End Enum
+
+    Public Enum HP_PUBLIC_TYPE
+        KAIIN_OR_OPEN_TYPE = 2
+        KAIIN_AND_OPEN_TYPE = 3
+    End Enum
+
+    Public Enum DISPLAY_MODE_BUKKEN_INFO
+        NON_DISPLAY = 0
+    End Enum
 
 End Class

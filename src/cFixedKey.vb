@@ -114,4 +114,11 @@ Partial Public Class cFixedKey
 
 #End Region
 
+    '固定キーマスタ.モード
+    Public Enum FIXED_KEY_MODE
+        enmBukkenSearch = 0
+        enmUseFixedKey = 1
+        enmTeikeiFixedKey = 2
+    End Enum
+
 End Class

@@ -8,11 +8,6 @@ Imports OutputHP.cList
 
 Partial Public Class cLists
 
-    ''' <summary>
-    ''' This list is selected from both B_取扱物件 and B_不要物件 in UNION ALL queries, so every field must
-    ''' exist in both tables in the same order.
-    ''' </summary>
-    Private Const PH_NECESSARY_FIELDS As String = "登録日,公開オプション,特選コード,物件分類,沿線,沿線2,沿線3,駅名,バス,徒歩,駅名2,バス2,徒歩2,駅名3,バス3,徒歩3,部屋数,地上階,地下階,階建,バス停種別,バス停名,バス停時間,バス停手段,建物構造,携帯Webコメント,価格,物件番号,物件コード,引渡年月,種別,種目,HP公開"
 
     'モバイル用定数（2010-08-06
     Private Const PhfilePath As String = "B_Html\i"

@@ -490,4 +490,9 @@ Public Class cProperty
     Public Shared _keyCollection() As KeyCollections = Nothing
 
 #End Region
+
+    Public Enum ENUM_SYSTEM_TYPE
+        ENUM_FREE_USER_TYPE = 1
+    End Enum
+
 End Class

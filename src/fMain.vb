@@ -754,7 +754,7 @@ Public Class fMain
                 For ctr2 As Integer = 0 To cProperty.DtEnsen.Rows.Count - 1
                     ' Lines without stations are not added, so uTrain indexes need not match
                     ' DtEnsen rows.
-                    Dim dtr() As DataRow = cProperty.DtEki.Select("沿線番号=" & CStr(cProperty.DtEnsen(ctr2).Item("沿線番号")), "表示順位")
+                    Dim dtr() As DataRow = cProperty.DtEki.Select("沿線番号=" & CStr(cProperty.DtEnsen.Rows(ctr2).Item("沿線番号")), "表示順位")
                     TrainM = New cDefine.TRAIN_CLASS
                     If dtr.Count > 0 Then
                         StationLst = New List(Of cDefine.STATION_INFO)
@@ -769,10 +769,10 @@ Public Class fMain
                             StationLst.Add(StationM)
                         Next
                         TrainM.uStation = StationLst                                'Station
-                        TrainM.strName = CStr(cProperty.DtEnsen(ctr2).Item("沿線名"))                    '沿線名称
-                        TrainM.strIndName = CStr(cProperty.DtEnsen(ctr2).Item("表示名"))                  '沿線表示名
-                        TrainM.lngNo = CLng(cProperty.DtEnsen(ctr2).Item("沿線番号"))                     '沿線番号
-                        TrainM.strReinsNo = CStr(cProperty.DtEnsen(ctr2).Item("レインズ沿線番号"))
+                        TrainM.strName = CStr(cProperty.DtEnsen.Rows(ctr2).Item("沿線名"))                    '沿線名称
+                        TrainM.strIndName = CStr(cProperty.DtEnsen.Rows(ctr2).Item("表示名"))                  '沿線表示名
+                        TrainM.lngNo = CLng(cProperty.DtEnsen.Rows(ctr2).Item("沿線番号"))                     '沿線番号
+                        TrainM.strReinsNo = CStr(cProperty.DtEnsen.Rows(ctr2).Item("レインズ沿線番号"))
                         cProperty.uTrain.Add(TrainM)
                     End If
                 Next

@@ -1,0 +1,2 @@
+/* placeholder: helper writes the INI stand-in */
+int GetPrivateProfileIntW(void){return 0;}

@@ -700,4 +700,194 @@ Partial Public Class cLists
         ' The file is written as UTF-8, matching the charset declared in the head meta tag.
         FileWrite(strFilePath, Bldr.ToString, Encoding.GetEncoding("UTF-8"))
     End Sub
+
+    ''' <summary>
+    ''' 地図のズームレベルの最大（物件が1点に集まっている場合など）
+    ''' </summary>
+    Private Const MAP_ZOOM_MAX As Integer = 15
+
+    ''' <summary>
+    ''' 地図に載せる物件（マーカーと同じ条件）の緯度・経度の平均（地図の中心）と範囲を求め、
+    ''' 範囲が収まるズームレベルを返す
+    ''' </summary>
+    ''' <param name="rows">物件データ</param>
+    ''' <param name="dblLat">中心の緯度（戻り値、対象がなければ0）</param>
+    ''' <param name="dblLng">中心の経度（戻り値、対象がなければ0）</param>
+    ''' <param name="dblLatMaxMin">緯度の範囲 (0)=最大 (1)=最小（戻り値）</param>
+    ''' <param name="dblLngMaxMin">経度の範囲 (0)=最大 (1)=最小（戻り値）</param>
+    ''' <returns>initializeに渡すズームレベル</returns>
+    Private Function MapsAverage(ByVal rows() As DataRow, ByRef dblLat As Double, ByRef dblLng As Double, _
+                                 ByVal dblLatMaxMin() As Double, ByVal dblLngMaxMin() As Double) As Integer
+        Dim lngCount As Long = 0
+        Dim dblSumLat As Double = 0
+        Dim dblSumLng As Double = 0
+        Dim dblRowLat As Double
+        Dim dblRowLng As Double
+        Dim dblSpan As Double
+        Dim strBefore As String = ""
+
+        dblLat = 0
+        dblLng = 0
+        dblLatMaxMin(0) = 0 : dblLatMaxMin(1) = 0
+        dblLngMaxMin(0) = 0 : dblLngMaxMin(1) = 0
+
+        If Not rows Is Nothing Then
+            For Each row As DataRow In rows
+                'マーカーを置く物件だけを対象とする（MakeGoogleMapの条件と同じ）
+                If (strBefore <> row.Item("物件番号").ToString()) And Not System.DBNull.Value.Equals(row("GoogleMap公開")) _
+                                        AndAlso CBool(row("GoogleMap公開")) _
+                                        And Val(row.Item("緯度").ToString()) <> 0 And Val(row.Item("経度").ToString()) <> 0 _
+                                        And (p_intKaiin = 1 Or ((p_intKaiin = 0 And Not System.DBNull.Value.Equals(row("会員公開"))) AndAlso Not CBool(row("会員公開")))) _
+                                        And (CInt(row.Item("公開オプション").ToString()) = 0 Or CInt(row.Item("公開オプション").ToString()) = 2) Then
+
+                    dblRowLat = Val(row.Item("緯度").ToString())
+                    dblRowLng = Val(row.Item("経度").ToString())
+
+                    '最大・最小
+                    If lngCount = 0 Or dblRowLat > dblLatMaxMin(0) Then dblLatMaxMin(0) = dblRowLat
+                    If lngCount = 0 Or dblRowLat < dblLatMaxMin(1) Then dblLatMaxMin(1) = dblRowLat
+                    If lngCount = 0 Or dblRowLng > dblLngMaxMin(0) Then dblLngMaxMin(0) = dblRowLng
+                    If lngCount = 0 Or dblRowLng < dblLngMaxMin(1) Then dblLngMaxMin(1) = dblRowLng
+
+                    dblSumLat += dblRowLat
+                    dblSumLng += dblRowLng
+                    lngCount += 1
+                End If
+                strBefore = row.Item("物件番号").ToString()
+            Next
+        End If
+
+        '平均＝地図の中心
+        If lngCount > 0 Then
+            dblLat = dblSumLat / lngCount
+            dblLng = dblSumLng / lngCount
+        End If
+
+        'ズームレベル：範囲の幅（度）が地図タイル1枚（360度÷2^ズーム）に収まる最大の値
+        dblSpan = Max(dblLatMaxMin(0) - dblLatMaxMin(1), dblLngMaxMin(0) - dblLngMaxMin(1))
+        If dblSpan <= 0 Then Return MAP_ZOOM_MAX
+        Return CInt(Max(1, Min(MAP_ZOOM_MAX, Floor(Log(360 / dblSpan, 2)))))
+    End Function
+
+    ''' <summary>
+    ''' 範囲内に地域情報（DtLocalInfo）が1件でもあるか
+    ''' </summary>
+    ''' <param name="dblMinLat">緯度の最小</param>
+    ''' <param name="dblMaxLat">緯度の最大</param>
+    ''' <param name="dblMinLng">経度の最小</param>
+    ''' <param name="dblMaxLng">経度の最大</param>
+    Private Function LocalExists(ByVal dblMinLat As Double, ByVal dblMaxLat As Double, ByVal dblMinLng As Double, ByVal dblMaxLng As Double) As Boolean
+        For Each rowLocal As DataRow In cProperty.DtLocalInfo.Rows
+            If Val(rowLocal.Item("緯度").ToString) >= dblMinLat And Val(rowLocal.Item("緯度").ToString) <= dblMaxLat _
+                And Val(rowLocal.Item("経度").ToString) >= dblMinLng And Val(rowLocal.Item("経度").ToString) <= dblMaxLng Then
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    ''' <summary>
+    ''' 範囲内の地域情報のマーカー（SetIcon）のスクリプトを作成し、その件数を返す
+    ''' </summary>
+    ''' <param name="rows">地域情報</param>
+    ''' <param name="strScript">マーカーのスクリプト（戻り値）</param>
+    ''' <param name="dblMinMaxLat">緯度の範囲 (0)=最大 (1)=最小</param>
+    ''' <param name="dblMinMaxLog">経度の範囲 (0)=最大 (1)=最小</param>
+    ''' <returns>範囲内の地域情報の件数</returns>
+    Private Function GetLocalCount(ByVal rows() As DataRow, ByRef strScript As String, ByVal dblMinMaxLat() As Double, ByVal dblMinMaxLog() As Double) As Long
+        Dim lngCount As Long = 0
+        Dim sbScript As New StringBuilder
+
+        For Each rowLocal As DataRow In rows
+            '範囲の判定はGetLocalInfo（地域情報リスト）と同じ
+            If Val(rowLocal.Item("緯度").ToString) >= dblMinMaxLat(1) And Val(rowLocal.Item("緯度").ToString) <= dblMinMaxLat(0) And Val(rowLocal.Item("経度").ToString) >= dblMinMaxLog(1) And Val(rowLocal.Item("経度").ToString) <= dblMinMaxLog(0) Then
+                lngCount += 1
+                ' 番号は地域情報リストのid（marker_link_9999 & ID）、アイコンはiconObj & (分類ID + 1)
+                sbScript.AppendLine("      SetIcon(9999" & rowLocal.Item("ID").ToString _
+                                    & ",iconObj" & (Val(rowLocal.Item("分類ID").ToString) + 1) _
+                                    & "," & rowLocal.Item("緯度").ToString _
+                                    & "," & rowLocal.Item("経度").ToString _
+                                    & ",""" & GetMapLocal(rowLocal) & """);")
+            End If
+        Next
+
+        strScript = sbScript.ToString.TrimEnd(vbCrLf.ToCharArray)
+        Return lngCount
+    End Function
+
+    ''' <summary>
+    ''' 物件マーカーの吹き出しの内容（スクリプトの文字列に入れるため " は \" にする）
+    ''' </summary>
+    ''' <param name="row">物件データ</param>
+    ''' <param name="strClassName">クラス名の接頭辞（""、kaiin-、j-、j-kaiin-）</param>
+    ''' <param name="blnFlg">False＝概要（1枚目）、True＝詳細（タブ表示の2枚目）</param>
+    Private Function GetMapDescription(ByVal row As DataRow, ByVal strClassName As String, ByVal blnFlg As Boolean) As String
+        Dim strMap As String
+
+        strMap = "<table cellspacing=\""0\"" class=\""" & strClassName & "map-data\"">"
+        Using vf As New cFixedKey((p_intKaiin <> 0), False)
+            If blnFlg = False Then
+                strMap &= "<tr><td class=\""title\"">" & IIf(gHp.intBCodeMode = 0, "物件番号", "物件コード").ToString & "</td><td class=\""data\"">" _
+                          & QuartEscape(IIf(gHp.intBCodeMode = 0, GetBukkenNoAdd("B" & SyubetuSymbolGet(CInt(row.Item("種別"))) & row.Item("物件番号").ToString()), row.Item("物件コード").ToString()).ToString) & "</td></tr>"
+                strMap &= "<tr><td class=\""title\"">種目</td><td class=\""data\"">" & IIf(Trim(row.Item("種目").ToString) = "", "&nbsp;", QuartEscape(row.Item("種目").ToString)).ToString & "</td></tr>"
+                strMap &= "<tr><td class=\""title\"">価格</td><td class=\""data\"">" & FormatDecimalCurrency(row.Item("価格").ToString(), 2) & "万円</td></tr>"
+                strMap &= "<tr><td class=\""title\"">交通</td><td class=\""data\"">" & QuartEscape(vf.FuncIndicate(row, "交通", False, "", False, p_intKaiin)) & "</td></tr>"
+            Else
+                strMap &= "<tr><td class=\""title\"">土地面積</td><td class=\""data\"">" & QuartEscape(vf.FuncIndicate(row, "土地面積㎡(坪)", False, "", False, p_intKaiin)) & "</td></tr>"
+                strMap &= "<tr><td class=\""title\"">建物面積</td><td class=\""data\"">" & QuartEscape(vf.FuncIndicate(row, "建物面積㎡(坪)", False, "", False, p_intKaiin)) & "</td></tr>"
+                strMap &= "<tr><td class=\""title\"">築年月</td><td class=\""data\"">" & IIf(Trim(row.Item("和暦築年月").ToString) = "", "&nbsp;", QuartEscape(row.Item("和暦築年月").ToString)).ToString & "</td></tr>"
+                'コメントの改行は<br />にしてから改行を除く
+                strMap &= "<tr><td class=\""title\"">コメント</td><td class=\""data\"">" & cCommon.DeleteCrlf(Replace(QuartEscape(vf.FuncIndicate(row, "Webコメント", False, "", False, p_intKaiin)), vbCrLf, "<br />"), True) & "</td></tr>"
+            End If
+        End Using
+        strMap &= "</table>"
+
+        Return strMap
+    End Function
+
+    ''' <summary>
+    ''' 地図一覧の物件リストのサムネイル（写真、なければ間取の先頭1枚）とそのリンク
+    ''' </summary>
+    ''' <param name="row">物件データ</param>
+    ''' <param name="hp">カテゴリー構造体（画像のリンク先の設定）</param>
+    ''' <returns>リンク付きの画像タグ。画像がなければ空文字</returns>
+    Private Function GetPictureLink(ByVal row As DataRow, ByVal hp As cDefine.HP_CATEGORY_COLOR_CLASS) As String
+        Dim imgObj As New cImageObject
+        Dim lstPicture As List(Of cDefine.PICTURE_DATA_CLASS)
+        Dim pic As cDefine.PICTURE_DATA_CLASS
+        Dim lngHeight As Long
+        Dim lngWidth As Long
+        Dim intPicKaiin As Integer
+        Dim strImg As String
+        Dim strLink As String
+
+        imgObj.InitProperty(CInt(row("種別")), p_intKaiin, False)
+        lstPicture = imgObj.GetPhoto(CInt(row("物件番号")), cDefine.PIC_KIND.Pict_Photo, 1)
+        If lstPicture.Count <= 0 Then
+            lstPicture = imgObj.GetPhoto(CInt(row("物件番号")), cDefine.PIC_KIND.Pict_Madori, 1)
+        End If
+        If lstPicture.Count <= 0 Then Return ""
+        pic = lstPicture(0)
+
+        '会員限定の画像は一般のページでは鍵の表示
+        If CInt(row("公開オプション")) <> 2 And pic.intKaiin = 1 And p_intKaiin = 0 Then
+            strImg = "<img src=""" & p_strLinkTarget & "option/key.gif"" border=""0"" alt=""" & IIf(gHp.strMemberExplanatory = "", "会員のみ閲覧可能", gHp.strMemberExplanatory).ToString & """ />"
+        Else
+            GetPicWidthHeight(pic.strFilePathAbs, 50, lngHeight, lngWidth, False)
+            strImg = "<img src=""" & pic.strFilePath & """ border=""0"" height=""" & lngHeight & """ width=""" & lngWidth _
+                     & """ alt=""" & IIf(pic.intKind = cDefine.PIC_KIND.Pict_Madori, gHp.strMadoriExplanatory, gHp.strPhotoExplanatory).ToString & """ />"
+        End If
+
+        '画像のリンク先：1＝詳細ページ（物件分類0のみ）、それ以外＝画像の拡大表示
+        If hp.intImageLinkTarget = 1 And CInt(row("物件分類")) = 0 Then
+            intPicKaiin = pic.intKaiin
+            If Not System.DBNull.Value.Equals(row("会員公開")) AndAlso CBool(row("会員公開")) Then intPicKaiin = 1
+            strLink = "<a href=""" & GetDescriptionlink(p_intKaiin <> 0, CInt(row("公開オプション")), intPicKaiin) _
+                      & DetailPageFolder(CInt(row("物件番号"))) & "/" & row.Item("物件番号").ToString() & "dat.html"" target=""" & hp.strDesTarget & """>"
+        Else
+            strLink = "<a href=""" & pic.strFilePath & """ rel=""lightbox"" title=""" & pic.strComm & """ target=""_blank"">"
+        End If
+
+        Return strLink & strImg & "</a>"
+    End Function
 End Class

@@ -153,6 +153,32 @@ Partial Public Class cLists
         Return strLink
     End Function
 
+    ''' <summary>
+    ''' 地図のマーカーのアイコンのパス（option/point*.gif）
+    ''' </summary>
+    ''' <param name="intIndex">アイコン番号（地域情報はランクの番号＋1、未分類は1）</param>
+    ''' <param name="intKind">1＝物件（point.gif）、2＝地域情報（point＋番号.gif）</param>
+    ''' <returns>このページからのアイコンのパス</returns>
+    Private Function GetIconLocal(ByVal intIndex As Integer, ByVal intKind As Integer) As String
+        Return p_strLinkTarget & "option/point" & IIf(intKind = 2, CStr(intIndex), "").ToString & ".gif"
+    End Function
+
+    ''' <summary>
+    ''' 地図ページの地域情報のアイコンの説明（ランクマスタ1件ごとにアイコンとランク名称）
+    ''' </summary>
+    ''' <returns>アイコンの説明のタグ</returns>
+    Private Function GetIconDescript() As String
+        Dim sbIcon As New StringBuilder
+
+        For Each rowRank As DataRow In cProperty.DtRank.Rows
+            ' アイコンはマーカーと同じ iconObj & (番号 + 1) の画像
+            sbIcon.Append("<img src=""" & GetIconLocal(CInt(rowRank.Item("番号").ToString) + 1, 2) & """ align=""middle"" alt=""" & rowRank.Item("ランク名称").ToString & """ />&nbsp;" _
+                          & rowRank.Item("ランク名称").ToString & "&nbsp;&nbsp;")
+        Next
+
+        Return sbIcon.ToString
+    End Function
+
     Private Function QuartEscape(ByVal strQE As String) As String
         Dim strResult As String
 

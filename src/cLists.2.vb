@@ -467,4 +467,41 @@ Partial Public Class cLists
     End Sub
 
 #End Region
+#Region " 沿線リンクのHTMLを作成 "
+    '*****************************************************************************************************
+    '　機能　：沿線駅一覧（MakeEkiList）の各沿線見出し（#Train沿線番号）へのリンクを作成
+    '　引数　：blnOtherPage　True:物件一覧ページ外から（物件一覧ファイル名を付ける）、False:同じページ内
+    '　備考　：MakeEkiListと同じく、掲載駅のある沿線だけ
+    '*****************************************************************************************************
+    Private Function MakeEnsenEkiLink(ByVal blnOtherPage As Boolean) As String
+        Dim sbHtml As New StringBuilder()
+        Dim strLink As String = String.Empty
+        Dim blnExist As Boolean = False
+
+        If cProperty.uTrain Is Nothing OrElse cProperty.uTrain.Count = 0 Then Return String.Empty
+
+        If blnOtherPage Then strLink = cProperty.HpColor(GetHPColorIndex(p_intMode, p_intKaiin)).strIchiranFileName
+
+        sbHtml.AppendLine("      <div class=""area-block"">")
+        sbHtml.AppendLine("        <h2>沿線一覧" & CType(IIf(p_intKaiin = 0, "", "（会員用）"), String) & "</h2>")
+        sbHtml.AppendLine("        <p>")
+        For i As Integer = 0 To cProperty.uTrain.Count - 1
+            If Func_TrainHpUpChk(i) Then
+                blnExist = True
+                With cProperty.uTrain(i)
+                    sbHtml.AppendLine("          <a href=""" & strLink & "#Train" & CStr(.lngNo) & """ target=""_self"" title=""" & .strName & """>" & .strName & "</a>　")
+                End With
+            End If
+        Next
+        sbHtml.AppendLine("        </p>")
+        sbHtml.Append("      </div>")
+
+        '掲載する沿線がなければ出力しない
+        If Not blnExist Then Return String.Empty
+
+        Return sbHtml.ToString
+
+    End Function
+
+#End Region
 End Class

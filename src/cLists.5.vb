@@ -583,5 +583,30 @@ Partial Public Class cLists
 
     End Sub
 
+    ''' <summary>
+    ''' エリア別物件一覧の抽出SQL作成（WHERE句まで）
+    ''' </summary>
+    ''' <param name="strFilter">抽出条件（公開オプション・種別など）</param>
+    ''' <param name="strAreaNo">エリア番号</param>
+    ''' <param name="strFields">取得項目</param>
+    ''' <param name="strOrder">並び順（追加テーブルの判定用）</param>
+    ''' <returns>駅1～駅3のいずれかがエリア駅に含まれる物件のSQL（ORDER BYは呼出し元で付加）</returns>
+    Private Function MakeAreaSQL(ByVal strFilter As String, ByVal strAreaNo As String, ByVal strFields As String, ByVal strOrder As String) As String
+        Dim strJoin As String
+        Dim strSQL As String
+
+        strJoin = "B_取扱物件 LEFT JOIN 緯度経度マスタ ON 緯度経度マスタ.物件ID=B_取扱物件.物件番号 "
+        strJoin = chkJoinTbl(strFields, strOrder, strJoin)
+
+        strSQL = "SELECT " & strFields & ",緯度経度マスタ.* FROM " & strJoin & "WHERE " & strFilter & _
+                 " AND EXISTS (SELECT * FROM エリア駅 WHERE エリア駅.エリア番号=" & strAreaNo & _
+                 " AND ((エリア駅.沿線番号=B_取扱物件.沿線番号 AND エリア駅.駅番号=B_取扱物件.駅番号)" & _
+                 " OR (エリア駅.沿線番号=B_取扱物件.沿線番号2 AND エリア駅.駅番号=B_取扱物件.駅番号2)" & _
+                 " OR (エリア駅.沿線番号=B_取扱物件.沿線番号3 AND エリア駅.駅番号=B_取扱物件.駅番号3)))"
+
+        '不要物件も同じ条件で抽出
+        Return strSQL & " UNION ALL " & Replace(strSQL, "_取扱物件", "_不要物件")
+
+    End Function
 
 End Class

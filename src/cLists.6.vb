@@ -369,4 +369,61 @@ Partial Public Class cLists
 
     End Sub
 
+    ''' <summary>
+    ''' 特選物件の存在チェック
+    ''' </summary>
+    ''' <returns>True:表示する特選に掲載物件あり、False:なし</returns>
+    ''' <remarks>MakeTokuListと同じ条件で、HP表示の特選ごとに物件を抽出する</remarks>
+    Private Function TokuBukCnt() As Boolean
+
+        Dim typ As cDefine.HP_CATEGORY_COLOR_CLASS = cProperty.HpColor(GetHPColorIndex(p_intMode, p_intKaiin))
+        Dim strWhere As String = WhereBunrui(p_intMode, False)
+        Dim fromTbl As String
+        Dim fWhere As String
+        Dim sql As String
+        Dim lngIchi As Integer = 0
+        Dim cBU As OleDbConnection
+        Dim dtView As DataTable
+
+        '公開オプションの条件
+        If p_intKaiin = 0 Then
+            If typ.intRough = 1 Then
+                fromTbl = IIf(typ.intMailToRough = 1, "(公開オプション=0 OR 公開オプション=1 OR 公開オプション=3)", "(公開オプション=0 OR 公開オプション=3)")
+            Else
+                fromTbl = "公開オプション=0"
+            End If
+        Else
+            If typ.intRough = 1 Then
+                If typ.intMailToRough = 1 Then
+                    fromTbl = IIf(cProperty.gHp.intKaiinOnly = 1, "(公開オプション=1 OR 公開オプション=2 OR 公開オプション=3)", "(公開オプション=0 OR 公開オプション=1 OR 公開オプション=2 OR 公開オプション=3)")
+                Else
+                    fromTbl = IIf(cProperty.gHp.intKaiinOnly = 1, "(公開オプション=2 OR 公開オプション=3)", "(公開オプション=0 OR 公開オプション=2 OR 公開オプション=3)")
+                End If
+            Else
+                fromTbl = IIf(cProperty.gHp.intKaiinOnly = 1, "公開オプション=2", "(公開オプション=0 OR 公開オプション=2)")
+            End If
+        End If
+
+        For Each dR As System.Data.DataRow In cProperty.DtTokusen.Select("切替フラグ=" & p_intMode, "表示順番 ASC")
+
+            lngIchi = lngIchi + 1
+
+            If CBool(dR("HP表示")) Then
+                fWhere = Me.GetFindTokusenSQL(lngIchi)
+                sql = "SELECT 物件番号 FROM B_取扱物件 WHERE " & fromTbl & " AND HP公開=True AND " & strWhere & " AND " & fWhere & _
+                      " UNION ALL " & _
+                      "SELECT 物件番号 FROM B_不要物件 WHERE 物件分類<>3 AND " & fromTbl & " AND HP公開=True AND " & strWhere & " AND " & fWhere
+
+                cBU = cDBAccess.OpenDB(False)
+                dtView = cDBAccess.GetDataFromSql(cBU, sql)
+                cDBAccess.CloseDB(cBU)
+
+                If Not (dtView Is Nothing) AndAlso dtView.Rows.Count > 0 Then Return True
+            End If
+        Next
+
+        Return False
+
+    End Function
+
 End Class

@@ -661,4 +661,36 @@ Partial Public Class cLists
         End Try
     End Sub
 
+    '******************************************************************
+    '機能：間取一覧（～l.html）・写真一覧（～p.html）の作成
+    '
+    '引数：rows        物件データ
+    '      strBaseName ファイル名
+    '      strSyubetu  種別記号（ファイル名の後に付ける）
+    '      uHpmode     HP基本設定情報（intPicMakeで作成する一覧を判定）
+    '      pTbl        一覧表と同じテーブル情報
+    '戻値：なし
+    '******************************************************************
+    Private Sub PicLayoutMake(ByVal rows() As DataRow, ByVal strBaseName As String, ByVal strSyubetu As String, _
+                              ByVal uHpmode As cDefine.HP_CATEGORY_COLOR_CLASS, ByVal pTbl As cDefine.CLASS_MAKE_HP_TABLE)
+
+        Dim enmPicList() As cDefine.PIC_LIST_TYPE = {cDefine.PIC_LIST_TYPE.MODE_LAYOUT, cDefine.PIC_LIST_TYPE.MODE_PICTURE}
+        Dim strSymbol() As String = {"l", "p"}
+        ' pTblは呼出し元で地図作成にも使うため、ファイル名は戻す
+        Dim strFileName As String = pTbl.strFileName
+        Dim strHtmlName As String = pTbl.strHtmlName
+
+        For i As Integer = 0 To UBound(enmPicList)
+            If cCommon.ConfirmPicMake(uHpmode.intPicMake, enmPicList(i)) Then
+                pTbl.strFileName = strFileName & strSymbol(i)
+                pTbl.strHtmlName = strBaseName & strSyubetu & strSymbol(i)
+                MakePicTblHtml(rows, uHpmode, enmPicList(i), pTbl)
+            End If
+        Next
+
+        pTbl.strFileName = strFileName
+        pTbl.strHtmlName = strHtmlName
+
+    End Sub
+
 End Class

@@ -170,6 +170,21 @@ Partial Public Class cLists
     End Sub
 
     ''' <summary>
+    ''' 物件一覧の出力先フォルダの確認（無ければ作成）
+    ''' </summary>
+    ''' <remarks>一般用はB_Html\、会員用はB_Html\kaiin\</remarks>
+    Private Sub MakeChkBukkenIchiran()
+        Dim strFolder As String = VBAddBackslash(AppPath) & "B_Html\" & IIf(p_intKaiin = ENUM_KAIIN.一般, "", "kaiin\")
+        Try
+            If Not System.IO.Directory.Exists(strFolder) Then
+                System.IO.Directory.CreateDirectory(strFolder)
+            End If
+        Catch ex As Exception
+            cLogger.LogWrite("システムエラー - MakeChkBukkenIchiran", cLogger.MessageType.Err, ex)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' コンストラクタ
     ''' </summary>
     ''' <param name="frm"></param>

@@ -67,6 +67,8 @@ Public Class fMain
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub fMain_Shown(sender As Object, e As System.EventArgs) Handles MyBase.Shown
+        ' Load で閉じたフォームには Shown が来ない（Mono では続けて来るため、ここで止める）
+        If Me.IsDisposed Then Exit Sub
         ' DB接続用バックグラウンド
         If cDBAccess.CreateWorkDB(False) = True Then
             Dim con As OleDbConnection = Nothing

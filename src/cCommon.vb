@@ -278,7 +278,8 @@ Public Class cCommon
         ' which the Using block handles. A file that is not a readable image throws out of this
         ' method.
         If strFileName <> "" AndAlso System.IO.File.Exists(strFileName) Then
-            Using img As System.Drawing.Image = System.Drawing.Image.FromFile(strFileName)
+            ' GDI+ は区切り文字を変換しないため、この環境の区切り文字に揃えて開く
+            Using img As System.Drawing.Image = System.Drawing.Image.FromFile(strFileName.Replace("\"c, System.IO.Path.DirectorySeparatorChar))
                 lngWidth = img.Width
                 lngHeight = img.Height
 
@@ -873,7 +874,7 @@ Public Class cCommon
             If lngBukkenNo <> 0 Then
                 bukkenNoWk = lngBukkenNo
             End If
-            resultStr = fixedKey.ReplaceKey(drs(0).Item("追加テキスト"), False, bukkenNoWk)
+            resultStr = fixedKey.ReplaceKey(CStr(drs(0).Item("追加テキスト")), False, bukkenNoWk)
         End If
         Return resultStr
     End Function

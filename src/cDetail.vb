@@ -98,7 +98,7 @@ Partial Public Class cDetail
 			'ファイルが存在する時のみ読み込む
 			If File.Exists(fileName) Then
 				' Code page 932 is Shift_JIS, and templates must be saved in that encoding.
-				' The relative path depends on the working directory.
+				' Callers pass the path under the app folder (VBAddBackslash(AppPath)), as the loan template does.
 				Using sr As StreamReader = New StreamReader(fileName, Encoding.GetEncoding(932)) '取得元のマスターファイル（テンプレート）
 					'テキストファイルを全て読み込む
 					entireText = sr.ReadToEnd()
@@ -145,16 +145,16 @@ Partial Public Class cDetail
 		If gHp.intDesign = 1 Then '"KN", "KS", "MN", "MS", "TN", "TS", "ZN", "ZS", "IN", "IS"
 			' Templates are read only for design 1. With design 0 these fields stay Nothing,
 			' and a missing file leaves an empty string.
-			m_TemplateSyousai_KN = ReadFile("B_Temp\DesignTemplate_s_KN.txt")
-			m_TemplateSyousai_KS = ReadFile("B_Temp\DesignTemplate_s_KS.txt")
-			m_TemplateSyousai_MN = ReadFile("B_Temp\DesignTemplate_s_MN.txt")
-			m_TemplateSyousai_MS = ReadFile("B_Temp\DesignTemplate_s_MS.txt")
-			m_TemplateSyousai_TN = ReadFile("B_Temp\DesignTemplate_s_TN.txt")
-			m_TemplateSyousai_TS = ReadFile("B_Temp\DesignTemplate_s_TS.txt")
-			m_TemplateSyousai_ZN = ReadFile("B_Temp\DesignTemplate_s_ZN.txt")
-			m_TemplateSyousai_ZS = ReadFile("B_Temp\DesignTemplate_s_ZS.txt")
-			m_TemplateSyousai_IN = ReadFile("B_Temp\DesignTemplate_s_IN.txt")
-			m_TemplateSyousai_IS = ReadFile("B_Temp\DesignTemplate_s_IS.txt")
+			m_TemplateSyousai_KN = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_KN.txt")
+			m_TemplateSyousai_KS = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_KS.txt")
+			m_TemplateSyousai_MN = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_MN.txt")
+			m_TemplateSyousai_MS = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_MS.txt")
+			m_TemplateSyousai_TN = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_TN.txt")
+			m_TemplateSyousai_TS = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_TS.txt")
+			m_TemplateSyousai_ZN = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_ZN.txt")
+			m_TemplateSyousai_ZS = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_ZS.txt")
+			m_TemplateSyousai_IN = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_IN.txt")
+			m_TemplateSyousai_IS = ReadFile(VBAddBackslash(AppPath) & "B_Temp\DesignTemplate_s_IS.txt")
 		End If
 
 		Dim intCnt As Integer = 0

@@ -429,7 +429,7 @@ Partial Public Class cLists
                     ' Unlike the station filter, this also requires HP公開=True.
                     strFilterOpt = strKakakuFilter & " AND 種別=" & CStr(intK) & " AND 物件分類<>3 AND HP公開=True"
 
-                    strWhere = MakeAreaSQL(strFilterOpt, strAreaNo, strMyOrder, p_SortOrderK)
+                    strWhere = MakeAreaSQL(strFilterOpt, strAreaNo, strMyOrder, IIf(p_intMode = 0, p_SortOrderK, p_SortOrderJ))
 
                 Else
                     strHtmlFileName = VBAddBackslash(cProperty.AppPath) & "B_Html\kaiin\" & strHtmlName & strSyubetu
@@ -449,12 +449,12 @@ Partial Public Class cLists
 
                     strFilterOpt = strKakakuFilter & " AND 種別=" & CStr(intK) & " AND 物件分類<>3 AND HP公開=True "
 
-                    strWhere = MakeAreaSQL(strFilterOpt, strAreaNo, strMyOrder, p_SortOrderK)
+                    strWhere = MakeAreaSQL(strFilterOpt, strAreaNo, strMyOrder, IIf(p_intMode = 0, p_SortOrderK, p_SortOrderJ))
                 End If
 
                 ' The ORDER BY is appended after MakeAreaSQL returns, so the string it returns
                 ' must end with its WHERE part.
-                strWhere = strWhere & " ORDER BY " & p_SortOrderK
+                strWhere = strWhere & " ORDER BY " & IIf(p_intMode = 0, p_SortOrderK, p_SortOrderJ)
 
                 pCn = Nothing
                 ' A connection is opened and closed for every area and type. It is closed before

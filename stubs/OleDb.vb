@@ -663,7 +663,25 @@ Namespace Global.System.Data.OleDb
                             Advance()
                             parts.Add(kw)
                             Continue Do
-                        Case "ON", "WHERE", "HAVING", "SET", "VALUES", "GROUP"
+                        Case "SET"
+                            ' UPDATE t SET a = x, b = y
+                            Advance()
+                            Dim sets As New List(Of String)
+                            Do
+                                Dim col = ParsePrimary()
+                                Dim target = col.Sql
+                                Expect("=")
+                                Dim v = ParseExpr()
+                                FixPair(col, v)     ' True as 1, a date given as text in the stored form
+                                sets.Add(target & " = " & v.Sql)
+                                If Not IsOp(Peek(), ",") Then Exit Do
+                                Advance()
+                            Loop
+                            parts.Add("SET " & String.Join(", ", sets))
+                            inFrom = False
+                            inOrder = False
+                            Continue Do
+                        Case "ON", "WHERE", "HAVING", "VALUES", "GROUP"
                             Advance()
                             parts.Add(kw)
                             inFrom = False

@@ -123,4 +123,16 @@ Public Class AppRun
         Return String.Join(vbLf, Directory.GetFiles(dir).Select(Function(f) IO.File.ReadAllText(f, SJIS)))
     End Function
 
+    ''' <summary>アプリフォルダの B_db のデータベースに sqlite3 で問い合わせ、結果の文字列を返す</summary>
+    Public Shared Function Sql(ByVal app As String, ByVal dbName As String, ByVal query As String) As String
+        Dim psi As New ProcessStartInfo("sqlite3", """" & Path.Combine(app, "B_db", dbName) & """ """ & query & """")
+        psi.UseShellExecute = False
+        psi.RedirectStandardOutput = True
+        psi.StandardOutputEncoding = Encoding.UTF8
+        Dim p As Process = Process.Start(psi)
+        Dim text As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return text.Trim()
+    End Function
+
 End Class

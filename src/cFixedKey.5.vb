@@ -92,6 +92,7 @@ Partial Public Class cFixedKey
                             If strTemp = "建ぺい率1(棟)" Then Exit For
                             If strTemp = "建ぺい率2(棟)" Then Exit For
                             If strTemp = "販売戸数" Then Exit For
+                            If strTemp = "最多価格帯" Then Exit For
                             If strTemp = "土地面積(坪)(棟)" Then Exit For
                             If strTemp = "建物面積(坪)(棟)" Then Exit For
                             If strTemp = "バルコニ面積(坪)(棟)" Then Exit For

@@ -610,7 +610,7 @@ Partial Public Class cLists
 
                         ' This runs for every non-null result, including when no link was written
                         ' above; blnAppear is passed through.
-                        phMakeTblHtml(IIf(Right(uTokusen(lngTableNum).uTokusenM(idx).strName, 2) = "物件", "情報", "物件情報"), rows, uTokusen(lngTableNum).uTokusenM(idx).blnAppear, strFileName, "", True)
+                        phMakeTblHtml(uTokusen(lngTableNum).uTokusenM(idx).strName & IIf(Right(uTokusen(lngTableNum).uTokusenM(idx).strName, 2) = "物件", "情報", "物件情報"), rows, uTokusen(lngTableNum).uTokusenM(idx).blnAppear, strFileName, "", True)
 
                     End If
 

@@ -243,13 +243,13 @@ Partial Public Class cLists
                         End If
 
                         ' The suffix becomes 情報 when 表示名 already ends in 物件, otherwise 物件情報.
-                        phMakeTblHtml(IIf(Right(drArr(lngLoop).Item("表示名"), 2) = "物件", "情報", "物件情報"),
+                        phMakeTblHtml(drArr(lngLoop).Item("表示名") & IIf(Right(drArr(lngLoop).Item("表示名"), 2) = "物件", "情報", "物件情報"),
                                                   drArrRec, CBool(drArr(lngLoop).Item("HP表示")), TmpFileName, "", True)
                     Else
 
                         ' With no rows, or when the query returned Nothing, there is no count
                         ' link, and phMakeTblSearch gets the category number in place of rows.
-                        phMakeTblSearch(IIf(Right(drArr(lngLoop).Item("表示名"), 2) = "物件", "情報", "物件情報"), _
+                        phMakeTblSearch(drArr(lngLoop).Item("表示名") & IIf(Right(drArr(lngLoop).Item("表示名"), 2) = "物件", "情報", "物件情報"), _
                                                      CInt(drArr(lngLoop).Item("物件種別")), CBool(drArr(lngLoop).Item("HP表示")), _
                                                      TmpFileName, "", True)
 

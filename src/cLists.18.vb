@@ -143,10 +143,10 @@ Partial Public Class cLists
                         strBknListBackName = Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & lngPage & ".html"
                         ' The previous link of page 1 points back to the unnumbered first file,
                         ' not "_0".
-                        If lngPage - 1 = 0 Then
+                        If lngPage - 2 = 0 Then
                             strBknListName = Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & ".html"
                         Else
-                            strBknListName = Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & lngPage - 1 & ".html"
+                            strBknListName = Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & lngPage - 2 & ".html"
                         End If
                         strBuf.AppendLine("    <br>")
                         ' A next link is written only while stations remain beyond the pages
@@ -178,7 +178,7 @@ Partial Public Class cLists
                         ' restarts with the next page's header. Otherwise the footer just appended
                         ' ends the last page.
                         If lngPage * 5 < lngAllBknCnt Then
-                            cCommon.FileWrite(cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash(PhfilePath) & strHtmlName, strBuf.ToString(), System.Text.Encoding.GetEncoding("Shift_JIS"))
+                            cCommon.FileWrite(cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash(PhfilePath) & IIf(lngPage = 1, strHtmlName, Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & lngPage - 1 & ".html"), strBuf.ToString(), System.Text.Encoding.GetEncoding("Shift_JIS"))
                             strBuf.Clear()
                             strBknListName = "e" & VB.Format(.lngNo, "") & "_" & lngPage & ".html" '2007/02/16
                             strFilePath = cCommon.VBAddBackslash(cProperty.AppPath) & "B_Html\i\" & strBknListName
@@ -266,7 +266,7 @@ Partial Public Class cLists
             cCommon.FileWrite(cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash(PhfilePath) & strHtmlName, strBuf.ToString(), System.Text.Encoding.GetEncoding("Shift_JIS"))
         Else
             ' A later page is saved under the base name plus "_" and its page number.
-            cCommon.FileWrite(cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash(PhfilePath) & Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & lngPage & ".html", strBuf.ToString(), System.Text.Encoding.GetEncoding("Shift_JIS"))
+            cCommon.FileWrite(cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash(PhfilePath) & Left(strHtmlName, InStr(1, strHtmlName, ".html") - 1) & "_" & IIf(blnFile, lngPage - 1, lngPage) & ".html", strBuf.ToString(), System.Text.Encoding.GetEncoding("Shift_JIS"))
         End If
 
         ' Only the HTML of the last page built is returned. Earlier pages exist only in their

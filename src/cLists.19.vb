@@ -47,12 +47,11 @@ Partial Public Class cLists
 
             ' lngCount is ByVal, so this reset never reaches the caller.
             lngCount = 0
-            lngPageCount = lngPageCount + 1
 
             ' The unnumbered name is the page before "_1": when lngPageCount goes from 0 to 1,
             ' "abc.html" links forward to "abc_1.html".
             strNextPage = Left(strHtName, InStr(1, strHtName, ".html") - 1) & "_" & _
-                            CStr(lngPageCount) & ".html"
+                            CStr(lngPageCount + 1) & ".html"
 
             ' The suffix is dropped when it would be "_0": at 1 this gives "abc.html", at 3
             ' "abc_2.html".
@@ -66,6 +65,7 @@ Partial Public Class cLists
             ' Only written out when lngPageCount is 11 or more; at 12 this gives "abc_2.html".
             strCommingPage = Left(strHtName, InStr(1, strHtName, ".html") - 1) & _
                             CStr(IIf(lngPageCount - 10 = 0, "", "_" & CStr(lngPageCount - 10))) & ".html" '前１０ページ
+            lngPageCount = lngPageCount + 1
 
             strsb.AppendLine("    <hr color=""#00ff00"">")
             strsb.AppendLine("    <br>")
@@ -136,6 +136,8 @@ Partial Public Class cLists
             ' A short page ends the listing, so no next-page link is written here.
             strPriPage = Left(strHtName, InStr(1, strHtName, ".html") - 1) & _
                             CStr(IIf(lngPageCount - 1 <= 0, "", "_" & CStr(lngPageCount - 1))) & ".html"
+            strCommingPage = Left(strHtName, InStr(1, strHtName, ".html") - 1) & _
+                            CStr(IIf(lngPageCount - 10 = 0, "", "_" & CStr(lngPageCount - 10))) & ".html" '前１０ページ
 
             If blnTokusenFlg = False Then
                 strETop = "e" & Left(strHtName, InStr(1, strHtName, "-") - 1) & ".html"

@@ -464,8 +464,8 @@ Public Class cTouList
                                 ' intCnt.
                                 intIdxOsonota = intCnt
                             Else
-                                '棟フリガナ行の作成
-                                strTable = strTable & MakeTouListPage(strKanaWk, arrTitle, strFuri, tmpStrPicture, strToupageTarget, strIrai, intHimoduke, intSyubetu)
+                                '棟フリガナ行の作成（記号以外の棟がない場合は書く行がない）
+                                If blnDataRead Then strTable = strTable & MakeTouListPage(strKanaWk, arrTitle, strFuri, tmpStrPicture, strToupageTarget, strIrai, intHimoduke, intSyubetu)
                                 ' The pending block is written first, and the arrays are reused
                                 ' for その他 from index 0. ReDim Preserve at each index sizes them to
                                 ' exactly the entries filled so far, so nothing from the previous

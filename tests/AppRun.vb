@@ -82,12 +82,12 @@ Public Class AppRun
         Return Process.Start(psi)
     End Function
 
-    ''' <summary>X上のウィンドウを題名で探す（xdotool）。見つかればそのID、無ければ""</summary>
-    Public Shared Function FindWindow(ByVal title As String, ByVal timeoutSec As Integer) As String
+    ''' <summary>X上のウィンドウを題名で探す（xdotool）。見つかればそのID、無ければ""。except のIDは除く</summary>
+    Public Shared Function FindWindow(ByVal title As String, ByVal timeoutSec As Integer, Optional ByVal except As String = "") As String
         Dim limit As Date = Now.AddSeconds(timeoutSec)
         Do
             For Each id As String In Xdotool("search --name .").Split(CChar(vbLf))
-                If id.Trim() <> "" AndAlso Xdotool("getwindowname " & id.Trim()).Trim() = title Then Return id.Trim()
+                If id.Trim() <> "" AndAlso id.Trim() <> except AndAlso Xdotool("getwindowname " & id.Trim()).Trim() = title Then Return id.Trim()
             Next
             Threading.Thread.Sleep(500)
         Loop While Now < limit
@@ -98,6 +98,11 @@ Public Class AppRun
     Public Shared Sub SendKey(ByVal windowId As String, ByVal key As String)
         Xdotool("windowactivate --sync " & windowId)
         Xdotool("key --window " & windowId & " " & key)
+    End Sub
+
+    ''' <summary>ウィンドウ（ボタン）をクリックする</summary>
+    Public Shared Sub Click(ByVal windowId As String)
+        Xdotool("mousemove --window " & windowId & " 5 5 click 1")
     End Sub
 
     Private Shared Function Xdotool(ByVal args As String) As String

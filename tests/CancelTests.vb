@@ -1,0 +1,45 @@
+''' <summary>
+''' キャンセル、棟のエラーによる中止、ロックファイル
+''' </summary>
+Public Class CancelTests
+
+    <Fact>
+    Public Sub キャンセルするとメッセージを出して閉じアップロードせずロックファイルを消す()
+        Dim app As String = AppRun.NewAppFolder()
+        ' 物件を10倍にして、実行中にボタンを押せるだけの時間をとる
+        Dim copies As New StringBuilder("CREATE TEMP TABLE t AS SELECT * FROM B_取扱物件;")
+        For i As Integer = 1 To 10
+            copies.Append("UPDATE t SET 物件番号=物件番号+10000; INSERT INTO B_取扱物件 SELECT * FROM t;")
+        Next
+        AppRun.Sql(app, "B8ProDB.mdb", copies.ToString())
+        Dim p = AppRun.Start(app, "PC01 1 """" 1 0")
+        Dim button As String = AppRun.FindWindow("キャンセル", 60)
+        Assert.NotEqual("", button)
+        Threading.Thread.Sleep(1000)
+        Assert.False(p.HasExited)
+        Assert.Equal("PC01", File.ReadAllLines(Path.Combine(app, "outputhplock"), AppRun.SJIS)(1))
+        AppRun.Click(button)
+        Dim msg As String = AppRun.FindWindow("キャンセル", 120, button)
+        Assert.NotEqual("", msg)
+        AppRun.SendKey(msg, "Return")
+        Assert.True(p.WaitForExit(60000))
+        Assert.False(File.Exists(Path.Combine(app, "outputhplock")))
+        Threading.Thread.Sleep(3000)
+        Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")))
+    End Sub
+
+    <Fact>
+    Public Sub 棟でエラーになるとメッセージを出して閉じアップロードしない()
+        Dim app As String = AppRun.NewAppFolder()
+        File.Delete(Path.Combine(app, "B_Temp", "TempTou", "DesignTemplate_TK.txt"))
+        Dim p = AppRun.Start(app, "PC01 1 """" 1 0")
+        Dim msg As String = AppRun.FindWindow("エラー", 120)
+        Assert.NotEqual("", msg)
+        AppRun.SendKey(msg, "Return")
+        Assert.True(p.WaitForExit(60000))
+        Assert.False(File.Exists(Path.Combine(app, "outputhplock")))
+        Threading.Thread.Sleep(3000)
+        Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")))
+    End Sub
+
+End Class

@@ -285,7 +285,7 @@ Partial Public Class cDetail
                 'HPの設定によって分岐表示(.NET簡易版を参考)
                 If cProperty.gHp.intTopPageLink = 0 Then                                          'GOTOPページ
                     If Not cCommon.ConfirmAbsolutePath(hpstruct.strGoTopFileName) Then
-                        .AppendLine("        <div class=""syousai-menu""><a href=" & """../../" & IIf(CLng(row("公開オプション")) <> 2 And intkaiin = 1 And (cProperty.gHp.intKaiinOnly = 1 Or cProperty.gHp.intATTestMode = 0), "../", "") & ConfirmFirstSrush(hpstruct.strGoTopFileName) & """ target=""" & hpstruct.strGoTopTarget & """ title=""" & hpstruct.strGoTopTarget & """>" & hpstruct.strGoTopTitle & "</a><br />")
+                        .AppendLine("        <div class=""syousai-menu""><a href=" & """../../" & stUrUMark & IIf(CLng(row("公開オプション")) <> 2 And intkaiin = 1 And (cProperty.gHp.intKaiinOnly = 1 Or cProperty.gHp.intATTestMode = 0), "../", "") & ConfirmFirstSrush(hpstruct.strGoTopFileName) & """ target=""" & hpstruct.strGoTopTarget & """ title=""" & hpstruct.strGoTopTarget & """>" & hpstruct.strGoTopTitle & "</a><br />")
                     Else
                         .AppendLine("        <div class=""syousai-menu""><a href=""" & hpstruct.strGoTopFileName & """ target=""" & hpstruct.strGoTopTarget & """ title=""" & hpstruct.strGoTopTitle & """>" & hpstruct.strGoTopTitle & "</a><br />")
                     End If

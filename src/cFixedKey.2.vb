@@ -749,7 +749,7 @@ Partial Public Class cFixedKey
                             Return rtnstr
 
 #Disable Warning BC42016
-                        Case "特色", "備考", "フリーテキスト"
+                        Case "特色", "備考"
 
                             If Not Trim(row(strKomoku).ToString) = "" Then
                                 rtnstr = row(strKomoku).ToString

@@ -598,11 +598,18 @@ Partial Public Class cLists
         strJoin = "B_取扱物件 LEFT JOIN 緯度経度マスタ ON 緯度経度マスタ.物件ID=B_取扱物件.物件番号 "
         strJoin = chkJoinTbl(strFields, strOrder, strJoin)
 
-        strSQL = "SELECT " & strFields & ",緯度経度マスタ.* FROM " & strJoin & "WHERE " & strFilter & _
-                 " AND EXISTS (SELECT * FROM エリア駅 WHERE エリア駅.エリア番号=" & strAreaNo & _
-                 " AND ((エリア駅.沿線番号=B_取扱物件.沿線番号 AND エリア駅.駅番号=B_取扱物件.駅番号)" & _
-                 " OR (エリア駅.沿線番号=B_取扱物件.沿線番号2 AND エリア駅.駅番号=B_取扱物件.駅番号2)" & _
-                 " OR (エリア駅.沿線番号=B_取扱物件.沿線番号3 AND エリア駅.駅番号=B_取扱物件.駅番号3)))"
+        'エリア内の駅（駅1→駅2→駅3の順で最初のもの）の沿線・駅・交通を対象～列で返す（FuncIndicateのエリア表示用）
+        Dim strIn As String = "EXISTS (SELECT * FROM エリア駅 WHERE エリア駅.エリア番号=" & strAreaNo & _
+                              " AND エリア駅.沿線番号=B_取扱物件.沿線番号# AND エリア駅.駅番号=B_取扱物件.駅番号#)"
+        Dim strTarget As String = String.Empty
+        For Each strCol As String In New String() {"沿線/沿線", "駅名/駅", "バス/バス", "徒歩/徒歩", "車/車"}
+            Dim strPair() As String = Split(strCol, "/")
+            strTarget = strTarget & ",IIF(" & Replace(strIn, "#", "") & ",B_取扱物件." & strPair(0) & ",IIF(" & Replace(strIn, "#", "2") & _
+                        ",B_取扱物件." & strPair(0) & "2,B_取扱物件." & strPair(0) & "3)) AS 対象" & strPair(1)
+        Next
+
+        strSQL = "SELECT " & strFields & strTarget & ",緯度経度マスタ.* FROM " & strJoin & "WHERE " & strFilter & _
+                 " AND (" & Replace(strIn, "#", "") & " OR " & Replace(strIn, "#", "2") & " OR " & Replace(strIn, "#", "3") & ")"
 
         '不要物件も同じ条件で抽出
         Return strSQL & " UNION ALL " & Replace(strSQL, "_取扱物件", "_不要物件")

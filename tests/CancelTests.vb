@@ -15,17 +15,21 @@ Public Class CancelTests
         Dim p = AppRun.Start(app, "PC01 1 """" 1 0")
         Dim button As String = AppRun.FindWindow("キャンセル", 60)
         Assert.NotEqual("", button)
-        Threading.Thread.Sleep(1000)
-        Assert.False(p.HasExited)
-        Assert.Equal("PC01", File.ReadAllLines(Path.Combine(app, "outputhplock"), AppRun.SJIS)(1))
+        Dim lockFile As String = Path.Combine(app, "outputhplock")
+        Dim limit As Date = Now.AddSeconds(30)
+        Do Until File.Exists(lockFile) OrElse Now > limit
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.Equal("PC01", File.ReadAllLines(lockFile, AppRun.SJIS)(1))
+        Assert.False(p.HasExited, "実行中")
         AppRun.Click(button)
         Dim msg As String = AppRun.FindWindow("キャンセル", 120, button)
         Assert.NotEqual("", msg)
         AppRun.SendKey(msg, "Return")
         Assert.True(p.WaitForExit(60000))
-        Assert.False(File.Exists(Path.Combine(app, "outputhplock")))
+        Assert.False(File.Exists(lockFile), "ロックファイル")
         Threading.Thread.Sleep(3000)
-        Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")))
+        Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")), "アップロード")
     End Sub
 
     <Fact>

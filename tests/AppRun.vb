@@ -27,12 +27,13 @@ Public Class AppRun
 
     Private Shared Sub CopyDir(ByVal src As String, ByVal dest As String)
         Directory.CreateDirectory(dest)
+        ' ビルド出力で実行したときの結果（ページ、ログ、ロック、呼び出し記録）は持ち込まない
         For Each f As String In Directory.GetFiles(src)
-            File.Copy(f, Path.Combine(dest, Path.GetFileName(f)))
+            Dim name As String = Path.GetFileName(f)
+            If Not name.EndsWith(".html") AndAlso name <> "Version" AndAlso name <> "outputhplock" AndAlso name <> "standin_calls.log" Then File.Copy(f, Path.Combine(dest, name))
         Next
         For Each d As String In Directory.GetDirectories(src)
-            Dim name As String = Path.GetFileName(d)
-            If name <> "B_Html" AndAlso name <> "B_log" Then CopyDir(d, Path.Combine(dest, name))
+            If Path.GetFileName(d) <> "B_log" Then CopyDir(d, Path.Combine(dest, Path.GetFileName(d)))
         Next
     End Sub
 
@@ -116,9 +117,11 @@ Public Class AppRun
         Return text
     End Function
 
-    ''' <summary>アプリフォルダからの相対パスのファイル（Shift_JIS）を読む</summary>
+    ''' <summary>アプリフォルダからの相対パスのファイルを読む（Shift_JIS、BOMがあればUTF-8）</summary>
     Public Shared Function ReadPage(ByVal app As String, ByVal relPath As String) As String
-        Return IO.File.ReadAllText(Path.Combine(app, relPath.Replace("\", "/")), SJIS)
+        Using sr As New StreamReader(Path.Combine(app, relPath.Replace("\", "/")), SJIS, True)
+            Return sr.ReadToEnd()
+        End Using
     End Function
 
     ''' <summary>その日のログ</summary>

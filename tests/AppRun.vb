@@ -107,7 +107,12 @@ Public Class AppRun
     End Sub
 
     Private Shared Function Xdotool(ByVal args As String) As String
-        Dim psi As New ProcessStartInfo("xdotool", args)
+        Return Output("xdotool", args)
+    End Function
+
+    ''' <summary>コマンドを実行し、標準出力（UTF-8）を返す</summary>
+    Private Shared Function Output(ByVal command As String, ByVal args As String) As String
+        Dim psi As New ProcessStartInfo(command, args)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.StandardOutputEncoding = Encoding.UTF8
@@ -133,14 +138,7 @@ Public Class AppRun
 
     ''' <summary>アプリフォルダの B_db のデータベースに sqlite3 で問い合わせ、結果の文字列を返す</summary>
     Public Shared Function Sql(ByVal app As String, ByVal dbName As String, ByVal query As String) As String
-        Dim psi As New ProcessStartInfo("sqlite3", """" & Path.Combine(app, "B_db", dbName) & """ """ & query & """")
-        psi.UseShellExecute = False
-        psi.RedirectStandardOutput = True
-        psi.StandardOutputEncoding = Encoding.UTF8
-        Dim p As Process = Process.Start(psi)
-        Dim text As String = p.StandardOutput.ReadToEnd()
-        p.WaitForExit()
-        Return text.Trim()
+        Return Output("sqlite3", """" & Path.Combine(app, "B_db", dbName) & """ """ & query & """").Trim()
     End Function
 
 End Class

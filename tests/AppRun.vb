@@ -129,6 +129,11 @@ Public Class AppRun
         End Using
     End Function
 
+    ''' <summary>ページに出る物件番号（Bk1001 などの表示）を出た順に重複なく</summary>
+    Public Shared Function Listings(ByVal app As String, ByVal page As String) As List(Of String)
+        Return Text.RegularExpressions.Regex.Matches(ReadPage(app, page), "B[kmtzi](10\d\d)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).Distinct().ToList()
+    End Function
+
     ''' <summary>その日のログ</summary>
     Public Shared Function ReadLog(ByVal app As String) As String
         Dim dir As String = Path.Combine(app, "B_log", "OutputHp")

@@ -9,9 +9,8 @@ Public Class PageTests
         Me.run = run
     End Sub
 
-    ''' <summary>ページに出る物件番号（Bk1001 などの表示）を出た順に重複なく</summary>
     Private Function Listings(ByVal page As String) As List(Of String)
-        Return Text.RegularExpressions.Regex.Matches(run.Page(page), "B[kmtzi](10\d\d)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).Distinct().ToList()
+        Return AppRun.Listings(run.App, page)
     End Function
 
     Private Function Exists(ByVal page As String) As Boolean

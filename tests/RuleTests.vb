@@ -3,10 +3,6 @@
 ''' </summary>
 Public Class RuleTests
 
-    Private Shared Function Listings(ByVal app As String, ByVal page As String) As List(Of String)
-        Return Text.RegularExpressions.Regex.Matches(AppRun.ReadPage(app, page), "B[kmtzi](10\d\d)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).Distinct().ToList()
-    End Function
-
     Private Shared Function RunWith(ByVal key As String, ByVal value As String) As String
         Dim app As String = AppRun.NewAppFolder()
         AppRun.SetIni(app, "B_SysHp.ini", "Homepage", key, value)
@@ -17,15 +13,15 @@ Public Class RuleTests
     <Fact>
     Public Sub 会員限定では会員ページに会員限定の物件だけを出す()
         Dim app As String = RunWith("KaiinOnly", "1")
-        Assert.Equal({"1004"}, Listings(app, "B_Html/kaiin/area-2k.html"))
-        Assert.Equal({"1003", "1010", "1001"}, Listings(app, "B_Html/area-2k.html"))
+        Assert.Equal({"1004"}, AppRun.Listings(app, "B_Html/kaiin/area-2k.html"))
+        Assert.Equal({"1003", "1010", "1001"}, AppRun.Listings(app, "B_Html/area-2k.html"))
         Assert.True(File.Exists(Path.Combine(app, "B_Html/kaiin/syousai/0/1012dat.html")))
     End Sub
 
     <Fact>
     Public Sub 棟の会員物件は設定があるときだけ載せる()
         Dim app As String = RunWith("ToukaiinAdd", "1")
-        Assert.Equal({"1013", "1011", "1016", "1012"}, Listings(app, "B_Html/g/syousai/1dat.html"))
+        Assert.Equal({"1013", "1011", "1016", "1012"}, AppRun.Listings(app, "B_Html/g/syousai/1dat.html"))
         Assert.Contains("../../kaiin/syousai/0/1013dat.html", AppRun.ReadPage(app, "B_Html/g/syousai/1dat.html"))
     End Sub
 

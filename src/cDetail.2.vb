@@ -657,7 +657,7 @@ Partial Public Class cDetail
                 End If
 
                 .AppendLine("  <div class=""description"">")
-                .AppendLine(cCommon.AddTag(2, IIf(CLng(row("種別")) >= 3, 1, 0), IIf(CLng(row("公開オプション")) = 2, 1, 0), 1, row("物件番号")))
+                .AppendLine(cCommon.AddTag(2, IIf(CLng(row("種別")) >= 3, 1, 0), IIf(CLng(row("公開オプション")) = 2, 1, IIf(intkaiin = 1, 1, 0)), 1, row("物件番号")))
                 .AppendLine("  </div>")
                 If cProperty.gHp.intCompanyOn >= 1 Then
                     .AppendLine(cCommon.MakeCompanyInfo(False, True))

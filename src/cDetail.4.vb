@@ -196,8 +196,8 @@ Partial Public Class cDetail
             Case 2
                 '考慮（戸建）
                 loanHTML = Replace(loanHTML, "[[ %頭金% ]]", hpCategoryColor.intLoanDownPay_t.ToString)
-                loanHTML = Replace(loanHTML, "[[ %ボーナス返済額% ]]", hpCategoryColor.intLoanBonus_mi.ToString)
-                loanHTML = Replace(loanHTML, "[[ %借入期間% ]]", hpCategoryColor.intLoanSpan_mi.ToString)
+                loanHTML = Replace(loanHTML, "[[ %ボーナス返済額% ]]", hpCategoryColor.intLoanBonus_t.ToString)
+                loanHTML = Replace(loanHTML, "[[ %借入期間% ]]", hpCategoryColor.intLoanSpan_t.ToString)
                 loanHTML = Replace(loanHTML, "[[ %金利% ]]", hpCategoryColor.strLoanRate_t)
             Case 3
                 '考慮しない（マンションのみ）

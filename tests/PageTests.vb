@@ -48,6 +48,8 @@ Public Class PageTests
         Assert.DoesNotContain("SetIcon(9999106,", map)
         Assert.DoesNotContain("SetIcon(9999107,", map)
         Assert.True(Exists("B_Html/shinchiku-lc.html"))
+        ' 一般ページの会員限定画像は option/member.gif の大きさで出す
+        Assert.Matches("src=""option/member.gif"" height=""[1-9]\d*"" width=""[1-9]", run.Page("B_Html/2-1ml.html"))
     End Sub
 
     <Fact>

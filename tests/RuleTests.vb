@@ -1,5 +1,5 @@
 ''' <summary>
-''' 設定で変わる規則（会員限定、棟の会員物件、ない設定の既定値）
+''' 設定で変わる規則（会員限定、棟の会員物件、ない設定の既定値、種別ごとのローン、会員のタグ）
 ''' </summary>
 Public Class RuleTests
 
@@ -30,6 +30,23 @@ Public Class RuleTests
         Dim app As String = RunWith("MakeTouPage", Nothing)
         Assert.False(File.Exists(Path.Combine(app, "B_Html/g_bukken1.html")))
         Assert.True(File.Exists(Path.Combine(app, "B_Html/b_bukken.html")))
+    End Sub
+
+    <Fact>
+    Public Sub 土地のローンは土地の設定を使い会員の詳細ページは上下とも会員のタグ()
+        Dim app As String = AppRun.NewAppFolder()
+        For Each kv As String() In {({"LoanBonusT", "7"}), ({"LoanSpanT", "25"}), ({"LoanBonusM", "3"}), ({"LoanSpanM", "30"})}
+            AppRun.SetIni(app, "B_SysHp.ini", "Homepage", kv(0), kv(1))
+        Next
+        AppRun.Sql(app, "B8ProDB.mdb", "INSERT INTO HP追加タグマスタ (画面タイプ,配置位置,モード,会員タイプ,物件タイプ,追加テキスト) VALUES (2,0,0,1,0,'会員上タグ'),(2,1,0,1,0,'会員下タグ')")
+        Assert.True(AppRun.Run(app, "PC01 0 """" 0 0"))
+        Dim land As String = AppRun.ReadPage(app, "B_Html/syousai/0/1021dat.html")
+        Assert.Contains("name=""bonus"" value=""7""", land)
+        Assert.Contains("name=""years"" value=""25""", land)
+        Dim member As String = AppRun.ReadPage(app, "B_Html/kaiin/syousai/0/1012dat.html")
+        Assert.Contains("会員上タグ", member)
+        Assert.Contains("会員下タグ", member)
+        Assert.DoesNotContain("お問い合わせは", member)
     End Sub
 
 End Class

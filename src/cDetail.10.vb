@@ -172,11 +172,11 @@ Partial Public Class cDetail
         If strKubun = "有" Then
             strBuf = strKubun
             If space > 0.0F Then
-                strBuf = strBuf & " 面積" & VBVarRaise(space, 2) & IIf(HpFlg = False, "平米", "㎡").ToString() & _
+                strBuf = strBuf & " 面積" & VBVarRaise(CDbl(CDec(space)), 2) & IIf(HpFlg = False, "平米", "㎡").ToString() & _
                          "(" & ConvTuboMensekiRaise(space.ToString()) & "坪)"
             End If
             If distance > 0.0F Then
-                strBuf = strBuf & " 距離" & VBVarRaise(distance, 2) & IIf(fullWidth = False, "m", "ｍ").ToString()
+                strBuf = strBuf & " 距離" & VBVarRaise(CDbl(CDec(distance)), 2) & IIf(fullWidth = False, "m", "ｍ").ToString()
             End If
         End If
 
@@ -193,7 +193,7 @@ Partial Public Class cDetail
                 Else
                     ' This rounds away from zero at nPos decimals. For example, 1.231 gives 1.24
                     ' and -1.231 gives -1.24. Whole numbers come back unchanged.
-                    varData = (Math.Sign(vValue) * -Int(-Math.Abs(vValue * 10 ^ nPos))) / (10 ^ nPos)
+                    varData = CDbl((Math.Sign(vValue) * -Int(-Math.Abs(CDec(vValue) * CDec(10 ^ nPos)))) / CDec(10 ^ nPos))
                 End If
             Else
                 varData = vValue
@@ -208,7 +208,7 @@ Partial Public Class cDetail
     Private Function ConvTuboMensekiRaise(ByVal strMenseki As String) As String
         ' One tsubo-per-square-metre factor is 0.3025, rounded up to 2 decimals. For example, 10.5
         ' gives 3.17625, which becomes 3.18. Non-numeric text reads as 0.
-        Return VBVarRaise((Val(strMenseki) * 0.3025F), 2).ToString()
+        Return VBVarRaise((Val(strMenseki) * 0.3025), 2).ToString()
     End Function
 
     ''' <summary>構造体の定義</summary>

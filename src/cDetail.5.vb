@@ -197,11 +197,12 @@ Partial Public Class cDetail
                     '物価番号3から沿線情報を3つめの作るとき  SelectDetailDetailで振り替えている
                     If CLng(row("沿線番号3")) >= 0 And CLng(row("駅番号3")) >= 0 Then
                         If cCommon.Func_TrainHpUpChk(CLng(row("沿線番号3")), intTokubetsuflg) = True And cCommon.Func_StationHpUpChk(CLng(row("沿線番号3")), CLng(row("駅番号3")), intTokubetsuflg) = True Then
-                            ' This is the last slot, so blnHit is not set here; nothing after it
-                            ' reads the flag.
+                            ' This is the last slot. blnHit is still set here, because the closing
+                            ' list tag below reads the flag.
                             If blnGetMapLinkOnly = False And blnHit = False Then
                                 sbHtml.AppendLine("    <ul class=""station-list"">")
                                 sbHtml.AppendLine("      <li>" & "■関連の" & cProperty.gHp.strTrainNm & "・" & cProperty.gHp.strStationNm & "から検索■" & "</li>")
+                                blnHit = True
                             End If
 
                             If blnGetMapLinkOnly = False Then
@@ -252,7 +253,7 @@ Partial Public Class cDetail
 
                     End If
 
-                    If blnGetMapLinkOnly = False Then sbHtml.AppendLine("    </ul>")
+                    If blnGetMapLinkOnly = False And blnHit = True Then sbHtml.AppendLine("    </ul>")
 
                 End If
 
@@ -349,11 +350,11 @@ Partial Public Class cDetail
                                 End If
                             Loop
 
-                        End If
+                            If blnGetMapLinkOnly = False Then
+                                sbHtml.AppendLine("      </li>")
+                                sbHtml.AppendLine("    </ul>")
+                            End If
 
-                        If blnGetMapLinkOnly = False Then
-                            sbHtml.AppendLine("      </li>")
-                            sbHtml.AppendLine("    </ul>")
                         End If
 
                         '最後にクローズ

@@ -427,6 +427,7 @@ Partial Public Class cDetail
                                     ' earlier. It returns the first area's link, and the map-page
                                     ' setting is not checked here.
                                     strPropertyInfoGoogleMap = "          <dd><a href=""" & strLink & "-gl.html#" & CLng(row("物件番号")) & """ title=""" & strAreaNm & " " & .strMapName & """>" & cProperty.gHp.strMapBackLink & "</a></dd>"
+                                    objRead.Close()
                                     Return strPropertyInfoGoogleMap
                                 End If
                             End If
@@ -438,9 +439,9 @@ Partial Public Class cDetail
                         Loop
                     End If
 
-                    ' This runs even when the reader had no rows, and no area heading opened a
-                    ' <dl> then.
-                    If blnGetMapLinkOnly = False Then
+                    ' This runs only when the reader had rows, so that the area heading opened a
+                    ' <dl>.
+                    If blnGetMapLinkOnly = False And objRead.HasRows Then
                         strInfo &= "        </dl>" & vbCrLf
                     End If
 

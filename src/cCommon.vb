@@ -1784,14 +1784,14 @@ Public Class cCommon
             .AppendLine(strIndent & "      function initialize() {")
 
             If gHp.intHideStreetView <> 0 Then
-                ' Latitude and longitude are written with the current culture's ToString, so the
-                ' JavaScript call needs a culture whose decimal separator is a period. The sixth
+                ' Latitude and longitude are written with the invariant culture, so the
+                ' JavaScript call gets a period as the decimal separator. The sixth
                 ' argument is true when intHideStreetView is nonzero.
-                .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & _
+                .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & _
                             gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & _
                             ", " & "true" & ", " & gHp.intShowDetailsMapPin & ", " & strBPano & ", " & gHp.intAddOverView & ");")
             Else
-                .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & _
+                .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & _
                             gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & _
                             ", " & "false" & ", " & gHp.intShowDetailsMapPin & ", " & strBPano & ", " & gHp.intAddOverView & ");")
             End If
@@ -2064,11 +2064,11 @@ Public Class cCommon
             If gHp.intHideStreetView <> 0 Then
                 ' This initmap also takes the route width and height and the option folder path,
                 ' so its argument order must match gmap_detail_svrt.js.
-                .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & gHp.intZoomDetailsMap & _
+                .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & _
                             ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", " & gHp.intWidthRoute & _
                             ", " & gHp.intHeightRoute & ", " & "true" & ", '" & folderName & "../../option/', " & gHp.intShowDetailsMapPin & ", " & strBPano & ", " & gHp.intAddOverView & ");")
             Else
-                .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & gHp.intZoomDetailsMap & _
+                .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & _
                             ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", " & gHp.intWidthRoute & _
                             ", " & gHp.intHeightRoute & ", " & "false" & ", '" & folderName & "../../option/', " & gHp.intShowDetailsMapPin & ", " & strBPano & ", " & gHp.intAddOverView & ");")
             End If
@@ -2178,7 +2178,7 @@ Public Class cCommon
             .AppendLine(strIndent & "      function initialize() {")
             ' The route variant of initmap also receives the option folder path, which includes
             ' the extra ../ for member pages.
-            .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & gHp.intZoomDetailsMap & _
+            .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & _
                         ", " & gHp.intWidthRoute & ", " & gHp.intHeightRoute & _
                         ", " & "'" & folderName & "../../option/', " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
             .AppendLine(strIndent & "      }")
@@ -2251,7 +2251,7 @@ Public Class cCommon
             .AppendLine(strIndent & "      function initialize() {")
             ' The plain map's initmap receives only the position, zoom, pin and overview settings.
             ' The map div comes after this script.
-            .AppendLine(strIndent & "        initmap(" & row("緯度").ToString & ", " & row("経度").ToString & ", " & gHp.intZoomDetailsMap & _
+            .AppendLine(strIndent & "        initmap(" & Convert.ToString(row("緯度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & Convert.ToString(row("経度"), System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & _
                         ", " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
             .AppendLine(strIndent & "      }")
             .AppendLine(strIndent & "      function GUnload() { }")

@@ -78,10 +78,10 @@ Partial Public Class cDetail : Implements IDisposable
         sb.AppendLine(strIndent & "    <script type=""text/javascript"">")
         sb.AppendLine(strIndent & "    //<![CDATA[")
         sb.AppendLine(strIndent & "      function initialize() {")
-        ' Coordinates and settings are written with default number formatting, so the thread
-        ' culture must use a dot as the decimal separator or the JavaScript call will not parse.
+        ' Coordinates are written with the invariant culture, so the JavaScript call gets a dot
+        ' as the decimal separator whatever the thread culture is.
         ' The argument order must match initmap in gmap_detail_normal.js.
-        sb.AppendLine(strIndent & "        initmap(" & lat & ", " & lng & ", " & gHp.intZoomDetailsMap & ", " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
+        sb.AppendLine(strIndent & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & ", " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
         sb.AppendLine(strIndent & "      }")
         sb.AppendLine(strIndent & "      function GUnload() { }")
         sb.AppendLine(strIndent & "    //]]>")
@@ -188,7 +188,7 @@ Partial Public Class cDetail : Implements IDisposable
         ' This initmap takes route width, route height and the option folder path, so its argument
         ' list differs from the plain map version. The path reuses strRel, so members' pages point
         ' one folder higher, the same as the script src.
-        sb.AppendLine(strIndent & "        initmap(" & lat & ", " & lng & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthRoute & ", " & gHp.intHeightRoute & ", '" & strRel & "../../option/', " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
+        sb.AppendLine(strIndent & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthRoute & ", " & gHp.intHeightRoute & ", '" & strRel & "../../option/', " & gHp.intShowDetailsMapPin & ", " & gHp.intAddOverView & ");")
         sb.AppendLine(strIndent & "      }")
         sb.AppendLine(strIndent & "      function GUnload() { }")
         sb.AppendLine(strIndent & "    //]]>")
@@ -288,9 +288,9 @@ Partial Public Class cDetail : Implements IDisposable
         If gHp.intHideStreetView <> 0 Then
             ' The argument order here is lat, lng, zoom, width, height, hide flag, pin,
             ' old-position flag, overview. It must match initmap in gmap_detail_sv.js.
-            sb.AppendLine(strIndent & "        initmap(" & lat & ", " & lng & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", true, " & gHp.intShowDetailsMapPin & ", " & strSVold & ", " & gHp.intAddOverView & ");")
+            sb.AppendLine(strIndent & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", true, " & gHp.intShowDetailsMapPin & ", " & strSVold & ", " & gHp.intAddOverView & ");")
         Else
-            sb.AppendLine(strIndent & "        initmap(" & lat & ", " & lng & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", false, " & gHp.intShowDetailsMapPin & ", " & strSVold & ", " & gHp.intAddOverView & ");")
+            sb.AppendLine(strIndent & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & gHp.intZoomDetailsMap & ", " & gHp.intWidthStreetView & ", " & gHp.intHeightStreetView & ", false, " & gHp.intShowDetailsMapPin & ", " & strSVold & ", " & gHp.intAddOverView & ");")
         End If
         sb.AppendLine(strIndent & "      }")
         sb.AppendLine(strIndent & "      function GUnload() { }")

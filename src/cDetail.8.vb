@@ -327,14 +327,14 @@ Partial Public Class cDetail
         ' non-zero, false when it is zero. Any change to the argument list has to be made in both
         ' calls.
         If cProperty.gHp.intHideStreetView <> 0 Then
-            ' lat and lng are turned into text with the current culture's number format, while the
+            ' lat and lng are turned into text with the invariant culture's number format, while the
             ' integer settings go in as bare numbers. The option path is the only quoted argument,
             ' and it uses the same member-page prefix as the script tags.
-            ssiGMAP.AppendLine(strSpace & "        initmap(" & lat & ", " & lng & ", " & cProperty.gHp.intZoomDetailsMap & ", " & cProperty.gHp.intWidthStreetView & ", " _
+            ssiGMAP.AppendLine(strSpace & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & cProperty.gHp.intZoomDetailsMap & ", " & cProperty.gHp.intWidthStreetView & ", " _
                                & cProperty.gHp.intHeightStreetView & ", " & cProperty.gHp.intWidthRoute & ", " & cProperty.gHp.intHeightRoute & ", true, '" & strMapPath & "../../option/', " & cProperty.gHp.intShowDetailsMapPin & ", " _
                                & strShowSV & ", " & cProperty.gHp.intAddOverView & ");")
         Else
-            ssiGMAP.AppendLine(strSpace & "        initmap(" & lat & ", " & lng & ", " & cProperty.gHp.intZoomDetailsMap & ", " & cProperty.gHp.intWidthStreetView & ", " _
+            ssiGMAP.AppendLine(strSpace & "        initmap(" & lat.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & lng.ToString(System.Globalization.CultureInfo.InvariantCulture) & ", " & cProperty.gHp.intZoomDetailsMap & ", " & cProperty.gHp.intWidthStreetView & ", " _
                                & cProperty.gHp.intHeightStreetView & ", " & cProperty.gHp.intWidthRoute & ", " & cProperty.gHp.intHeightRoute & ", false, '" & strMapPath & "../../option/', " & cProperty.gHp.intShowDetailsMapPin & ", " _
                                & strShowSV & ", " & cProperty.gHp.intAddOverView & ");")
         End If

@@ -435,7 +435,7 @@ Partial Public Class cDetail
                     If row.IsNull("緯度") = False And row.IsNull("経度") = False Then
                         ' The red marker is added when intShowDetailsMapPinPh is 0. Zoom and size
                         ' come straight from the global settings.
-                        work.AppendLine("    <div align=""left""><img src=""http://maps.google.com/maps/api/staticmap?center=" & CType(row("緯度"), Double) & "," & CType(row("経度"), Double) & "&maptype=mobile&format=gif" & IIf(gHp.intShowDetailsMapPinPh = 0, "&markers=color:red|label:|" & CType(row("緯度"), Double) & "," & CType(row("経度"), Double), "") & "&zoom=" & gHp.intZoomDetailsMapPh & "&size=" & gHp.intWidthDetailsMapPh & "x" & gHp.intHeightDetailsMapPh & "&sensor=false""></div>")
+                        work.AppendLine("    <div align=""left""><img src=""http://maps.google.com/maps/api/staticmap?center=" & CType(row("緯度"), Double).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & CType(row("経度"), Double).ToString(System.Globalization.CultureInfo.InvariantCulture) & "&maptype=mobile&format=gif" & IIf(gHp.intShowDetailsMapPinPh = 0, "&markers=color:red|label:|" & CType(row("緯度"), Double).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & CType(row("経度"), Double).ToString(System.Globalization.CultureInfo.InvariantCulture), "") & "&zoom=" & gHp.intZoomDetailsMapPh & "&size=" & gHp.intWidthDetailsMapPh & "x" & gHp.intHeightDetailsMapPh & "&sensor=false""></div>")
                         work.AppendLine("    <div align=""left"">" & gHp.strMapAttension & "</div>")
                     End If
                 End If

@@ -371,6 +371,7 @@ Partial Public Class cDetail
 						pDescriptionTbl(intCnt).strField = p_strInitialDescriptionB(intCnt)
 						pDescriptionTbl(intCnt).strAppear = p_strInitialDescriptionA(intCnt)
 					End If
+					pDescDtReader.Close()
 				End Using
 
 				intCnt += 1

@@ -281,11 +281,11 @@ Partial Public Class cFixedKey
             ' Area is rounded up to 2 decimals and also given in tsubo, also rounded up: 1.234
             ' gives " 面積1.24平米(0.38坪)", with ㎡ when HpFlg.
             If space > 0 Then
-                strRet = strRet & " 面積" & VBVarRaise(space, 2) & IIf(Not HpFlg, "平米", "㎡").ToString & "(" & ConvTuboMensekiRaise(space.ToString) & "坪)"
+                strRet = strRet & " 面積" & VBVarRaise(CDbl(CDec(space)), 2) & IIf(Not HpFlg, "平米", "㎡").ToString & "(" & ConvTuboMensekiRaise(space.ToString) & "坪)"
             End If
 
             If distance > 0 Then
-                strRet = strRet & " 距離" & VBVarRaise(distance, 2) & IIf(Not fullWidth, "m", "ｍ").ToString
+                strRet = strRet & " 距離" & VBVarRaise(CDbl(CDec(distance)), 2) & IIf(Not fullWidth, "m", "ｍ").ToString
             End If
 
             SetBackConv = strRet
@@ -483,7 +483,7 @@ Partial Public Class cFixedKey
                 If Val(vValue) = Fix(Val(vValue)) Then
                     dblRet = vValue
                 Else
-                    dblRet = Math.Sign(vValue) * -Int(-Math.Abs(vValue * (10 ^ nPos))) / (10 ^ nPos)
+                    dblRet = CDbl(Math.Sign(vValue) * -Int(-Math.Abs(CDec(vValue) * CDec(10 ^ nPos))) / CDec(10 ^ nPos))
                 End If
             Else
                 dblRet = vValue
@@ -506,7 +506,7 @@ Partial Public Class cFixedKey
 
         ' Square metres times 0.3025 give tsubo, rounded up to 2 decimals: "10" gives 3.03.
         ' Non-numeric text reads as 0.
-        ConvTuboMensekiRaise = VBVarRaise(Val(strMenseki) * 0.3025F, 2).ToString
+        ConvTuboMensekiRaise = VBVarRaise(Val(strMenseki) * 0.3025, 2).ToString
 
     End Function
 

@@ -194,7 +194,7 @@ Public Class cImageObject
         Dim strFile As String = String.Empty
         If intPicKind = cDefine.PIC_KIND.Pict_Pano Then
             Dim MoviePath As String = GetMoviePath(intPicKaiin)
-            strFile = cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash("B_Html\") & IIf(intPicKaiin = 1, cCommon.VBAddBackslash("kaiin"), "") & MoviePath
+            strFile = cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash("B_Html\") & IIf(intPicKaiin = 1, cCommon.VBAddBackslash("kaiin"), "") & cCommon.VBAddBackslash(PicDir) & MoviePath
         Else
             strFile = cCommon.VBAddBackslash(cProperty.AppPath) & cCommon.VBAddBackslash("B_Html\") & IIf(intPicKaiin = 1, cCommon.VBAddBackslash("kaiin"), "") & cCommon.VBAddBackslash(PicDir) & cCommon.SyubetuSymbolGet(intBknKind) & lngBknNo & "p" & PicDir & ".jpg"
         End If

@@ -56,9 +56,9 @@ Partial Public Class cLists
                 photoList = Nothing
                 photoList = clsImageList.GetPhoto(uRow.Item("物件番号").ToString, intMode, 0)
 
-                ' The counting pass counts listings that have a photo and a 公開オプション of 0 or 2.
+                ' The counting pass counts listings that have a photo, 物件分類 0 and a 公開オプション of 0 or 2.
                 ' This count, intTotalRowCount, is what the headers and footers receive.
-                If photoList.Count > 0 And (CInt(uRow.Item("公開オプション")) = 0 Or CInt(uRow.Item("公開オプション")) = 2) Then
+                If photoList.Count > 0 And CInt(uRow.Item("物件分類").ToString) = 0 And (CInt(uRow.Item("公開オプション")) = 0 Or CInt(uRow.Item("公開オプション")) = 2) Then
                     intTotalRowCount += 1
                 End If
 

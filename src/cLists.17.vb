@@ -181,6 +181,8 @@ Partial Public Class cLists
                         wStartPos = InStr(drArr(lngLoop).Item("検索SQL"), "WHERE") + 5
                         strSQL = SearchSQLConv(Mid(drArr(lngLoop).Item("検索SQL"), wStartPos + 1, _
                                                         Len(drArr(lngLoop).Item("検索SQL")) - wStartPos))
+                    Else
+                        strSQL = String.Empty
                     End If
 
                     ' Conditions on 業者名 need the 元付/客付 agent queries joined in. Without 業者名 the
@@ -201,7 +203,7 @@ Partial Public Class cLists
                     ' The saved condition is combined with this section's 種別 filter and the fixed
                     ' exclusions, so a saved search cannot reach categories hidden on the site.
                     ' p_SortOrderK3 is used for residential and J3 for business.
-                    fromSQL = "SELECT * FROM " & strTables & " WHERE " & strSQL & " AND " & strWhere & " AND 物件分類<>3 AND 公開オプション=0 AND HP公開=True ORDER BY " & IIf(intLoop = 0, p_SortOrderK3, p_SortOrderJ3)
+                    fromSQL = "SELECT * FROM " & strTables & " WHERE " & IIf(strSQL = "", "", strSQL & " AND ") & strWhere & " AND 物件分類<>3 AND 公開オプション=0 AND HP公開=True ORDER BY " & IIf(intLoop = 0, p_SortOrderK3, p_SortOrderJ3)
 
                     '2011.04.16 貸店舗と貸事務所が分離表示
                     If InStr(1, drArr(lngLoop).Item("検索SQL") & "", "_取扱物件", vbTextCompare) > 0 Then
@@ -371,7 +373,7 @@ Partial Public Class cLists
                         Else
                             strNextFileName = "bukken_" & (cnt - 1) & ".html"
                         End If
-                        If (lngLoop + 1) <= uTrain.Count Then
+                        If (lngLoop + 1) < uTrain.Count Then
                             sData.AppendLine("    <br>")
                             If cnt = 0 Then
                                 sData.AppendLine("    <div align=""left"">" & "<a href=""bukken.html"">" & "物件一覧Topへ" & "</a></div>")

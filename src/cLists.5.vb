@@ -71,7 +71,7 @@ Partial Public Class cLists
                     For j = 0 To wt.uStation.Count - 1
                         iStn = Func_StationHpUpChk(cProperty.uTrain(i).lngNo, cProperty.uTrain(i).uStation(j).lngNo)
 
-                        If iStn Then
+                        If flg And iStn Then
                             sbHtml.AppendLine("          <tr>")
                             sbHtml.AppendLine("            <td class=""ichititle""><a name=""Train" & CStr(wt.lngNo) & "-" & CStr(wt.uStation(j).lngNo) & """ id=""Train" & CStr(wt.lngNo) & "-" & CStr(wt.uStation(j).lngNo) & """><strong>" & wt.uStation(j).strName & "</strong></a></td>")
                         End If

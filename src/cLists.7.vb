@@ -186,7 +186,7 @@ Partial Public Class cLists
                             strSql = "SELECT " _
                                 & strField & CStr(IIf(HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem = "", "", ",")) & HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem & ",緯度経度マスタ.* FROM " _
                                 & strTableJoin _
-                                & "WHERE 公開オプション=0 AND HP公開=True AND " _
+                                & "WHERE 物件分類<>3 AND 公開オプション=0 AND HP公開=True AND " _
                                 & strWhereOnly & " ORDER BY " & p_SortOrderK3
                         Else
 
@@ -206,7 +206,7 @@ Partial Public Class cLists
                             strSql = "SELECT " _
                                 & strField & CStr(IIf(HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem = "", "", "," & HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem)) & ",緯度経度マスタ.* FROM " _
                                 & strTableJoin _
-                                & "WHERE 公開オプション=0 AND HP公開=True AND " _
+                                & "WHERE 物件分類<>3 AND 公開オプション=0 AND HP公開=True AND " _
                                 & strWhereOnly & " ORDER BY " & p_SortOrderJ3
                         End If
                     Else
@@ -227,7 +227,7 @@ Partial Public Class cLists
                             strSql = "SELECT " _
                                 & strField & CStr(IIf(HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem = "", "", "," & HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem)) & ",緯度経度マスタ.* FROM " _
                                 & strTableJoin _
-                                & "WHERE " _
+                                & "WHERE 物件分類<>3 AND " _
                                 & CStr(IIf(gHp.intKaiinOnly = 1, "公開オプション=2", "(公開オプション=0 or 公開オプション=2)")) & "AND HP公開=True AND " _
                                 & strWhereOnly & " ORDER BY " & p_SortOrderK3
                         Else
@@ -248,7 +248,7 @@ Partial Public Class cLists
                             strSql = "SELECT " _
                                 & strField & CStr(IIf(HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem = "", "", "," & HpColor(GetHPColorIndex(CInt(p_intMode), CInt(p_intKaiin))).strSrchSortItem)) & ",緯度経度マスタ.* FROM " _
                                 & strTableJoin _
-                                & "WHERE " _
+                                & "WHERE 物件分類<>3 AND " _
                                 & CStr(IIf(gHp.intKaiinOnly = 1, "公開オプション=2", "(公開オプション=0 or 公開オプション=2)")) & "AND HP公開=True AND " _
                                 & strWhereOnly & " ORDER BY " & p_SortOrderJ3
                         End If
@@ -260,7 +260,9 @@ Partial Public Class cLists
                         ' Replace rewrites every occurrence of B_取扱物件 in the query, including join
                         ' keys and column qualifiers. Both halves of the UNION ALL therefore
                         ' select the same column list.
-                        strSql = strSql & " UNION ALL " & Replace(strSql, "B_取扱物件", "B_不要物件")
+                        Dim intOrderPos As Integer = InStrRev(strSql, " ORDER BY ")
+                        Dim strSqlBody As String = Left(strSql, intOrderPos - 1)
+                        strSql = strSqlBody & " UNION ALL " & Replace(strSqlBody, "B_取扱物件", "B_不要物件") & Mid(strSql, intOrderPos)
                     End If
 
                     Dim dbPubCon As System.Data.OleDb.OleDbConnection = Nothing
@@ -282,6 +284,7 @@ Partial Public Class cLists
                 End If
 
                 Dim blnHTMLZeroReg As Boolean = False
+                blnZero = False
                 '物件0件の場合、何もしない
                 If rowsBukken.Count > 0 Then
 
@@ -354,8 +357,8 @@ Partial Public Class cLists
 
                     'Str64の検索要素から件数カウント項目外
                     lngCount = 0
-                    ' blnZero is never reset inside the loop. Once it is set, page generation
-                    ' below is skipped for this row and every later row.
+                    ' blnZero is reset for each row. Once it is set, page generation
+                    ' below is skipped for this row.
                     If gHp.intListNoMake = 1 Then
                         'TEST用　ファイル出力ok
                         blnZero = True

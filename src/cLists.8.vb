@@ -375,9 +375,10 @@ Partial Public Class cLists
             sb.AppendLine("       <div class=""area-block-footer""><a href=""#IchiTop"">▲ページトップ</a></div>")
          End If
       Catch ex As Exception
-         ' An exception is logged and not rethrown, and whatever HTML was built before it is still
-         ' returned.
+         ' An exception is logged and not rethrown, and any partly built HTML is discarded so an
+         ' empty string is returned.
          cLogger.LogWrite("システムエラー", cLogger.MessageType.Err, ex)
+         sb.Length = 0
       End Try
 
       Return sb.ToString

@@ -330,7 +330,6 @@ Partial Public Class cLists
 
                         If strHpColor.intDetailPos = 1 Then
                             If CInt(row("公開オプション")) = 1 Or CInt(row("公開オプション")) = 3 Then
-                                s.AppendLine("        <tr>")
                                 s.AppendLine("          <td class=""" + kubun + """>")
                                 If strHpColor.intLinkOrMail = 1 Then
                                     If strHpColor.intTarget = 0 Then
@@ -437,7 +436,6 @@ Partial Public Class cLists
                         ''''''''''''''''''''''''''''''''''''''''''''''''''
                         If strHpColor.intDetailPos = 0 Then
                             If CInt(row("公開オプション")) = 1 Or CInt(row("公開オプション")) = 3 Then
-                                s.AppendLine("        <tr>")
                                 s.AppendLine("          <td class=""" + kubun + """ colspan=" & CStr(IIf(strHpColor.intPicField = 0, CStr(dim_now - 2), CStr(dim_now - 1))) & ">")
                                 s.AppendLine("            <img src=""" + p_strLinkTarget + "option/" + sImageFolder + "pic_bukken_closed" + Trim(strHpColor.strRoughExt) + """>" & CustomReplace(strHpColor.strRoughMongon, row, p_intKaiin))
                                 s.AppendLine("          </td>")
@@ -573,7 +571,7 @@ Partial Public Class cLists
                         s.AppendLine("          <td class=""" + kubun + """>")
 
                         If strHpColor.intLinkOrMail = 0 Then
-                            s.AppendLine("            <a href=""mailto:" & Trim(strHpColor.strLinkOrMail) & "?Subject=" & cCommon.URLEncode(pTbl.strTitle + "からのお問い合わせ") & "&amp;body=""""title=" & Trim(strHpColor.strHyojiMoji) & ">")
+                            s.AppendLine("            <a href=""mailto:" & Trim(strHpColor.strLinkOrMail) & "?Subject=" & cCommon.URLEncode(pTbl.strTitle + "からのお問い合わせ") & "&amp;body=""title=" & Trim(strHpColor.strHyojiMoji) & ">")
                             s.AppendLine("              <img src=""" & p_strLinkTarget & "option/reference.gif"">")
                             s.AppendLine("            </a>")
                             s.AppendLine("          </td>")

@@ -280,8 +280,8 @@ Partial Public Class cLists
                 If gHp.intPayChangeFlg = ENUM_ONOFF.オン Then
                     '値下物件一覧作成
                     thrPriceChange = New System.Threading.Thread(AddressOf MakePriceChangeList)
-                    thrPriceChange.Start()
                     thrPriceChange.IsBackground = True
+                    thrPriceChange.Start()
                 End If
 
                 '特選物件一覧作成
@@ -497,8 +497,8 @@ Partial Public Class cLists
 
         End If
 
-        ' Polls until the mobile thread ends, and the loop also ends after a cancel aborts it,
-        ' since IsAlive is then false.
+        ' Polls until the mobile thread ends, and a cancel aborts it and returns without a
+        ' completion message.
         If Not thrPhCt Is Nothing Then
 
             Do
@@ -518,6 +518,7 @@ Partial Public Class cLists
                         thrPhCt.Abort()
                         thrPhCt.Join()
                     End If
+                    Exit Sub
                 End If
 
             Loop

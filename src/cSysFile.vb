@@ -541,7 +541,7 @@ Public Class cSysFile
                 ghp.intKaiinAdd = CInt(.GetInteger(0))
 
                 .KeyName = "ToiawaseURL"
-                Dim strToiawaseURL As String = Replace(ghp.strPhURL, "http://", "")
+                Dim strToiawaseURL As String = Replace(Replace(ghp.strPhURL, "https://", ""), "http://", "")
                 strToiawaseURL = CStr(IIf(InStr(1, strToiawaseURL, "/") <> 0, Left(strToiawaseURL, InStr(1, strToiawaseURL, "/")), strToiawaseURL))
                 strToiawaseURL = "https://fc.example/" & strToiawaseURL & CStr(IIf(Right(strToiawaseURL, 1) = "/", "", "/")) & "secure/inquiryform/b/inquiryform.php"
                 ' The built address is only the fallback; a ToiawaseURL entry in the file replaces

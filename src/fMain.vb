@@ -124,6 +124,10 @@ Public Class fMain
 
         ' 初期取得処理
         Call Me.SetUp()
+        If Not p_Exception Is Nothing Then
+            Me.Close()
+            Exit Sub
+        End If
         Dim clsList As New cLists(Me)
         Dim clsDetail As New cDetail(Me)
         Dim dtmStart As Date = Now
@@ -245,6 +249,9 @@ Public Class fMain
         Dim t As New Thread(AddressOf GetIniData)
         t.IsBackground = True
         t.Start()
+        While t.IsAlive
+            Application.DoEvents()
+        End While
 
         ' 物件データ取得処理
         Dim t2 As New Thread(AddressOf GetData)
@@ -526,8 +533,8 @@ Public Class fMain
 
                 '棟データ取得処理
                 con1 = cDBAccess.OpenDB(True)
-                ' The 棟 messages go to Label1 and ProgressBar1, which GetIniData may be updating
-                ' at the same time.
+                ' The 棟 messages go to Label1 and ProgressBar1, after GetIniData has finished
+                ' with them.
                 Me.Invoke(Me.Label1Delegate, "棟データ取得中...", 800)
 
                 sbSql.AppendLine("SELECT ")
@@ -784,8 +791,9 @@ Public Class fMain
             Me.Invoke(Me.Label2Delegate, "データ取得完了しました。", cntProgress)
 
         Catch ex As Exception
-            ' The error is only shown; tables loaded before it stay set, later ones are not
-            ' loaded, and SetUp goes on waiting for the other threads.
+            ' The error is shown and kept in p_Exception so StartUp stops before generating pages;
+            ' SetUp goes on waiting for the other threads.
+            p_Exception = ex
             MsgBox("エラーが発生しました。" & vbNewLine & ex.Message, MsgBoxStyle.Critical, "エラー")
         Finally
             ' con is always closed; con1 exists only when 棟 pages are on.

@@ -1,5 +1,5 @@
 ''' <summary>
-''' キャンセル、棟のエラーによる中止、ロックファイル
+''' キャンセル、棟やデータの読み込みのエラーによる中止、ロックファイル
 ''' </summary>
 Public Class CancelTests
 
@@ -33,17 +33,22 @@ Public Class CancelTests
     End Sub
 
     <Fact>
-    Public Sub 棟でエラーになるとメッセージを出して閉じアップロードしない()
-        Dim app As String = AppRun.NewAppFolder()
-        File.Delete(Path.Combine(app, "B_Temp", "TempTou", "DesignTemplate_TK.txt"))
-        Dim p = AppRun.Start(app, "PC01 1 """" 1 0")
-        Dim msg As String = AppRun.FindWindow("エラー", 120)
-        Assert.NotEqual("", msg)
-        AppRun.SendKey(msg, "Return")
-        Assert.True(p.WaitForExit(60000))
-        Assert.False(File.Exists(Path.Combine(app, "outputhplock")))
-        Threading.Thread.Sleep(3000)
-        Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")))
+    Public Sub 棟やデータの読み込みでエラーになるとメッセージを出して閉じアップロードしない()
+        ' 棟のテンプレートがない場合と、特選のファイル名が空の場合
+        For Each breakApp As Action(Of String) In {
+                Sub(a) File.Delete(Path.Combine(a, "B_Temp", "TempTou", "DesignTemplate_TK.txt")),
+                Sub(a) AppRun.Sql(a, "B8ProDB.mdb", "UPDATE 特選マスタ SET ファイル名=NULL WHERE 特選No=2")}
+            Dim app As String = AppRun.NewAppFolder()
+            breakApp(app)
+            Dim p = AppRun.Start(app, "PC01 1 """" 1 0")
+            Dim msg As String = AppRun.FindWindow("エラー", 120)
+            Assert.NotEqual("", msg)
+            AppRun.SendKey(msg, "Return")
+            Assert.True(p.WaitForExit(60000))
+            Assert.False(File.Exists(Path.Combine(app, "outputhplock")))
+            Threading.Thread.Sleep(3000)
+            Assert.False(File.Exists(Path.Combine(app, "standin_calls.log")))
+        Next
     End Sub
 
 End Class

@@ -75,6 +75,9 @@ Public Class PageTests
         Assert.Contains("5件の居住用物件を公開中", html)
         Assert.Contains("営業時間 10:00～19:00（水曜定休）", html)
         Assert.DoesNotContain("[[ %", html)
+        ' セットバックは入力どおりの小数で出る（0.3m が 0.31m に切り上がらない）
+        Assert.Contains("距離0.3m</td>", run.Page("B_Html/syousai/0/1022dat.html"))
+        Assert.Contains("距離0.3m<", run.Page("B_Html/i/syousai/0/1022.html"))
     End Sub
 
     <Fact>
@@ -105,6 +108,7 @@ Public Class PageTests
         Assert.Contains("3,500万円台 (1戸)", ph)
         Assert.Contains("2,980万円 ～ 3,580万円", ph)
         Assert.DoesNotContain("[[ %", ph)
+        Assert.Equal(Text.RegularExpressions.Regex.Matches(ph, "<tr>").Count, Text.RegularExpressions.Regex.Matches(ph, "</tr>").Count)
     End Sub
 
     <Fact>

@@ -374,8 +374,8 @@ Partial Public Class cLists
         ' An en-US culture with a Gregorian calendar keeps the date literal in Gregorian
         ' yyyy/MM/dd whatever the machine's locale or calendar is, so the string comparison
         ' against 日付 stays valid.
-        Dim jpcl_cl As New CultureInfo("en-US", True)
-        jpcl_cl.DateTimeFormat.Calendar = New GregorianCalendar
+        Dim cultureEN As New CultureInfo("en-US", True)
+        cultureEN.DateTimeFormat.Calendar = New GregorianCalendar
 
         blnChange = Func_ChangePayBukkenChk()
 
@@ -407,7 +407,7 @@ Partial Public Class cLists
                 ' The cutoff is today minus (intPayChangeListing - 1) days, so 7 keeps changes
                 ' dated from six days ago through today. Both halves of the UNION ALL repeat the
                 ' same filter, so a change here must be made twice.
-                strSQL = "SELECT " & PH_NECESSARY_FIELDS & " FROM B_取扱物件 WHERE EXISTS(SELECT * FROM 価格履歴マスタ WHERE B_取扱物件.物件番号=価格履歴マスタ.物件No AND 物件分類<>3 AND HP公開=True AND HP掲載=True AND 公開オプション=0 AND 種別=" & intCount & " AND 日付>='" & Now.AddDays(-1 * (gHp.intPayChangeListing - 1)).ToString("yyyy/MM/dd", jpcl_cl) & "') UNION ALL SELECT " & PH_NECESSARY_FIELDS & " FROM B_不要物件 WHERE EXISTS(SELECT * FROM 価格履歴マスタ WHERE B_不要物件.物件番号=価格履歴マスタ.物件No AND 物件分類<>3 AND HP公開=True AND HP掲載=True AND 公開オプション=0 AND 種別=" & intCount & " AND 日付>='" & Now.AddDays(-1 * (gHp.intPayChangeListing - 1)).ToString("yyyy/MM/dd", jpcl_cl) & "') ORDER BY " & IIf(intCount <= 2, p_SortOrderK2, p_SortOrderJ2)
+                strSQL = "SELECT " & PH_NECESSARY_FIELDS & " FROM B_取扱物件 WHERE EXISTS(SELECT * FROM 価格履歴マスタ WHERE B_取扱物件.物件番号=価格履歴マスタ.物件No AND 物件分類<>3 AND HP公開=True AND HP掲載=True AND 公開オプション=0 AND 種別=" & intCount & " AND 日付>='" & Now.AddDays(-1 * (gHp.intPayChangeListing - 1)).ToString("yyyy/MM/dd", cultureEN) & "') UNION ALL SELECT " & PH_NECESSARY_FIELDS & " FROM B_不要物件 WHERE EXISTS(SELECT * FROM 価格履歴マスタ WHERE B_不要物件.物件番号=価格履歴マスタ.物件No AND 物件分類<>3 AND HP公開=True AND HP掲載=True AND 公開オプション=0 AND 種別=" & intCount & " AND 日付>='" & Now.AddDays(-1 * (gHp.intPayChangeListing - 1)).ToString("yyyy/MM/dd", cultureEN) & "') ORDER BY " & IIf(intCount <= 2, p_SortOrderK2, p_SortOrderJ2)
                 cn = Nothing
                 ' A new connection is opened and closed for each type. The returned DataTable is
                 ' used after the connection is closed.

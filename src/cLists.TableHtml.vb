@@ -305,12 +305,12 @@ Partial Public Class cLists
                         obj.intBknKind = CInt(row("種別"))
                         ' intBknKind is set on the shared obj before GetPhoto, so each call runs
                         ' with the current row's type.
-                        Dim mojiretsu As List(Of cDefine.PICTURE_DATA_CLASS) = obj.GetPhoto(CLng(row("物件番号")), cDefine.PIC_KIND.Pict_All, 0)
+                        Dim lstPicture As List(Of cDefine.PICTURE_DATA_CLASS) = obj.GetPhoto(CLng(row("物件番号")), cDefine.PIC_KIND.Pict_All, 0)
 
 
                         ' One members-only photo is enough to switch the detail link, so the loop
                         ' stops at the first match.
-                        For Each p As cDefine.PICTURE_DATA_CLASS In mojiretsu
+                        For Each p As cDefine.PICTURE_DATA_CLASS In lstPicture
                             If p.intKaiin = 1 Then
                                 SyogakuFlg = True
                                 Exit For

@@ -777,10 +777,10 @@ Public Class cCommon
             strHTML &= vbCrLf & "      <a name=""IchiTop"" id=""IchiTop""></a><div class=""update-time"">" & strDaytime & " 更新</div>"
             If UpDateDay = "" Then
                 strHTML &= vbCrLf & "      <div class=""update-next"">次回更新予定日："
-                strHTML &= vbCrLf & "        <script language=""JavaScript"" type=""text/javascript"">koushinyotei();</script>"
+                strHTML &= vbCrLf & "        <script language=""JavaScript"" type=""text/javascript"">koushinyotei();</script></div>"
             ElseIf UpDateDay = "false" Then
             Else
-                strHTML &= vbCrLf & "      <div class=""update-next"">次回更新予定日：" & UpDateDay
+                strHTML &= vbCrLf & "      <div class=""update-next"">次回更新予定日：" & UpDateDay & "</div>"
             End If
             strHTML &= vbCrLf & "      </div>"
             strHTML &= vbCrLf & "    </div>"
@@ -1682,12 +1682,13 @@ Public Class cCommon
         Dim strSplit As String()
 
         ' Defaults missing from the user's list are appended after it, so the user's order wins.
-        ' Items "3,1" with defaults "1,2,3,4" give {"3","1","2","4"}. Presence is tested with
-        ' String.Contains on the whole item text. Empty items return the defaults split.
+        ' Items "3,1" with defaults "1,2,3,4" give {"3","1","2","4"}. Presence is tested per
+        ' whole item, so items "10" with defaults "1,10" give {"10","1"}. Empty items return the
+        ' defaults split.
         If strItems <> "" Then
             Dim defItems() As String = Split(strDefaultItems, ",")
             For lngCntr = 0 To UBound(defItems)
-                If strItems.Contains(defItems(lngCntr)) = False Then
+                If ("," & strItems & ",").Contains("," & defItems(lngCntr) & ",") = False Then
                     strItems = strItems & "," & defItems(lngCntr)
                 End If
             Next

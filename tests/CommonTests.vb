@@ -12,4 +12,10 @@ Public Class CommonTests
         Assert.False(OutputHP.cCommon.ConfirmAbsolutePath(""))
     End Sub
 
+    <Fact>
+    Public Sub 並び順の項目にない既定の項目を後ろに足す()
+        Assert.Equal({"物件番号", "価格"}, OutputHP.cCommon.SortItemsSplit("物件番号", "価格,物件番号"))
+        Assert.Equal({"坪価格", "価格", "物件番号"}, OutputHP.cCommon.SortItemsSplit("坪価格", "価格,物件番号"))
+    End Sub
+
 End Class

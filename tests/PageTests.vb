@@ -27,6 +27,9 @@ Public Class PageTests
         Assert.Equal({"1009", "1001"}, Listings("B_Html/pay-changek.html"))
         Assert.Equal({"1011", "1001"}, Listings("B_Html/shinchiku.html"))
         Assert.Equal({"1003", "1010", "1002"}, Listings("B_Html/srch_kodate3500.html"))
+        ' 更新日の見出しは開いた div をすべて閉じる
+        Dim page As String = run.Page("B_Html/1-1k.html")
+        Assert.Equal(Text.RegularExpressions.Regex.Matches(page, "<div[ >]").Count, Text.RegularExpressions.Regex.Matches(page, "</div>").Count)
     End Sub
 
     <Fact>

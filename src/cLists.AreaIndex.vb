@@ -30,7 +30,7 @@ Partial Public Class cLists
             objCssFile = New cCssFile
             With objCssFile
                 .m_MemberType = IIf(p_intKaiin = 0, cCssFile.ENUM_MEMBER_TYPE.NORMAL_MODE, cCssFile.ENUM_MEMBER_TYPE.MEMBER_MODE)
-                .m_DataType = IIf(p_intMode = 0, cCssFile.ENUM_DATA_TYPE.KYOJYU_MODE, cCssFile.ENUM_DATA_TYPE.KYOJYU_MODE)
+                .m_DataType = IIf(p_intMode = 0, cCssFile.ENUM_DATA_TYPE.KYOJYU_MODE, cCssFile.ENUM_DATA_TYPE.JIGYOU_MODE)
                 .m_PageType = cCssFile.ENUM_PAGE_TYPE.BUKKEN_LIST_PAGE
             End With
             strCssFileName = objCssFile.GetCssFileName(False)

@@ -1,5 +1,5 @@
 ''' <summary>
-''' 設定で変わる規則（会員限定、棟の会員物件、ない設定の既定値、種別ごとのローン、会員のタグ）
+''' 設定で変わる規則（会員限定、棟の会員物件、ない設定の既定値、種別ごとのローン、会員のタグ、事業用の追加CSS）
 ''' </summary>
 Public Class RuleTests
 
@@ -30,6 +30,14 @@ Public Class RuleTests
         Dim app As String = RunWith("MakeTouPage", Nothing)
         Assert.False(File.Exists(Path.Combine(app, "B_Html/g_bukken1.html")))
         Assert.True(File.Exists(Path.Combine(app, "B_Html/b_bukken.html")))
+    End Sub
+
+    <Fact>
+    Public Sub 事業用のエリア一覧は事業用の追加CSSを読む()
+        Dim app As String = AppRun.NewAppFolder()
+        AppRun.SetIni(app, "B_SysHp.ini", "Jigyo", "AddTagCssB", "1")
+        Assert.True(AppRun.Run(app, "PC01 0 """" 0 0"))
+        Assert.Contains("href=""option/normal_jigyou_bukken_page.css""", AppRun.ReadPage(app, "B_Html/area3.html"))
     End Sub
 
     <Fact>

@@ -197,11 +197,11 @@ Partial Public Class cLists
     Public Sub phMakeHtml()
         'モバイルリスト作成-------------------------------------------------
 
-        strNewList = String.Empty
-        strPriceChange = String.Empty
-        strTokuList = String.Empty
-        strSrchList = String.Empty
-        strEnsenEki = String.Empty
+        strPhNewList = String.Empty
+        strPhPriceChange = String.Empty
+        strPhTokuList = String.Empty
+        strPhSrchList = String.Empty
+        strPhEnsenEki = String.Empty
 
         '新着物件リスト作成
         If gHp.intNewUpFlg = 1 Then

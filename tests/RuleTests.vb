@@ -3,9 +3,9 @@
 ''' </summary>
 Public Class RuleTests
 
-    Private Shared Function RunWith(ByVal key As String, ByVal value As String) As String
+    Private Shared Function RunWith(ByVal key As String, ByVal value As String, Optional ByVal section As String = "Homepage") As String
         Dim app As String = AppRun.NewAppFolder()
-        AppRun.SetIni(app, "B_SysHp.ini", "Homepage", key, value)
+        AppRun.SetIni(app, "B_SysHp.ini", section, key, value)
         Assert.True(AppRun.Run(app, "PC01 0 """" 0 0"))
         Return app
     End Function
@@ -34,9 +34,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub 事業用のエリア一覧は事業用の追加CSSを読む()
-        Dim app As String = AppRun.NewAppFolder()
-        AppRun.SetIni(app, "B_SysHp.ini", "Jigyo", "AddTagCssB", "1")
-        Assert.True(AppRun.Run(app, "PC01 0 """" 0 0"))
+        Dim app As String = RunWith("AddTagCssB", "1", "Jigyo")
         Assert.Contains("href=""option/normal_jigyou_bukken_page.css""", AppRun.ReadPage(app, "B_Html/area3.html"))
     End Sub
 
